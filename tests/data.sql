@@ -1,0 +1,1 @@
+-- Test data: the rows that the tests read.
