@@ -328,10 +328,7 @@ Partial Public Class _Default
 
                 'Определяем запрос
                 cmd = New NpgsqlCommand("SELECT nn,pre1,pre2,pre3,pos1,pos2,pos3 FROM rekv where naim=@naim;", con)
-                ' Session("baas") ends as the nn of the last matching rekv row read here. The
-                ' earlier values (1, the usebases nn and the result of the descending scan) are
-                ' only fallbacks.
-                cmd.Parameters.AddWithValue("@naim", Trim(DropDownList2.SelectedValue))
+                cmd.Parameters.AddWithValue("@naim", Trim(org1))
                 reader = cmd.ExecuteReader()
 
                 'Если есть строки
@@ -360,7 +357,10 @@ Partial Public Class _Default
 
                 'Определяем запрос
                 cmd = New NpgsqlCommand("SELECT nn,pre1,pre2,pre3,pos1,pos2,pos3 FROM rekv where naim=@naim;", con)
-                cmd.Parameters.AddWithValue("@naim", Trim(org1))
+                ' Session("baas") ends as the nn of the last matching rekv row read here. The
+                ' earlier values (1, the usebases nn, the result of the descending scan and the
+                ' stored organisation org1) are only fallbacks.
+                cmd.Parameters.AddWithValue("@naim", Trim(DropDownList2.SelectedValue))
                 reader = cmd.ExecuteReader()
 
                 'Если есть строки

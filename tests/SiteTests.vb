@@ -1,10 +1,128 @@
 Imports Xunit
 
+' Each test signs in afresh, so no test depends on the session of another.
 Public Class SiteTests
+
+    Private Shared Function SignedIn(name As String) As Browser
+        Dim browser As New Browser()
+        browser.SignIn(name)
+        Return browser
+    End Function
 
     <Fact>
     Public Sub AboutShowsTheVersion()
         Dim browser As New Browser()
         Assert.Contains("Регистрация документов организации 4.6 версия MS SQL (Web клиент)", browser.Open("About.aspx"))
+    End Sub
+
+    <Fact>
+    Public Sub SignedOutPageOffersSignInAndNoDocument()
+        Dim browser As New Browser()
+        browser.Open("Default.aspx")
+        Assert.Equal("Вход не выполнен", browser.Title())
+        Assert.Contains("Регистрация документов организации 4.6 версия PostgreSQL (Web клиент)", browser.Page)
+        Assert.Contains("href=""Login.aspx""", browser.Page)
+        Assert.Empty(browser.Rows())
+        Assert.DoesNotContain("Поставка", browser.Page)
+    End Sub
+
+    <Fact>
+    Public Sub EmptyOrUnknownNameStaysSignedOut()
+        Dim browser As New Browser()
+        For Each name In {"", "Никто"}
+            browser.SignIn(name)
+            Assert.Contains("Пользователь не найден", browser.Page)
+            browser.Open("Default.aspx")
+            Assert.Equal("Вход не выполнен", browser.Title())
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ListShowsWhatTheUsersLevelAllows()
+        Dim ivanov = SignedIn("Иванов")
+        Assert.Equal("Пользователь Иванов", ivanov.Title())
+        Assert.Equal({4, 3, 2, 1}, ivanov.Rows())
+        ' Петров: only documents whose pop1-pop5 name him or his department.
+        Assert.Equal({2, 1}, SignedIn("Петров").Rows())
+        ' Сидоров: also those naming him in otvall (incoming), Otprav (outgoing) or poluch (internal).
+        Dim sidorov = SignedIn("Сидоров")
+        Assert.Equal({3, 2}, sidorov.Rows())
+        sidorov.Choose("DropDownList1", "Исходящие")
+        Assert.Equal({1}, sidorov.Rows())
+        sidorov.Choose("DropDownList1", "Внутренние")
+        Assert.Equal({1}, sidorov.Rows())
+    End Sub
+
+    <Fact>
+    Public Sub RegisterTypeWithoutRightIsNotOffered()
+        Dim page = SignedIn("Петров").Page
+        Assert.Contains("<option value=""Исходящие"">", page)
+        Assert.DoesNotContain("Внутренние", page)
+    End Sub
+
+    <Fact>
+    Public Sub ChangingRegisterTypeShowsItsList()
+        Dim browser = SignedIn("Иванов")
+        browser.Choose("DropDownList1", "Исходящие")
+        Assert.Equal(Enumerable.Range(102, 10).Reverse(), browser.Rows())
+        browser.Choose("DropDownList1", "Внутренние")
+        Assert.Contains("Приказ", browser.Page)
+        Assert.DoesNotContain("Исходящее", browser.Page)
+    End Sub
+
+    <Fact>
+    Public Sub ChangingOrganisationShowsItsDocuments()
+        Dim browser = SignedIn("Иванов")
+        browser.Choose("DropDownList2", "Организация Б")
+        Assert.Equal({5}, browser.Rows())
+        browser.Open("Default.aspx")
+        Assert.Equal({5}, browser.Rows())
+    End Sub
+
+    <Fact>
+    Public Sub EachStatusListsItsRows()
+        Dim browser = SignedIn("Иванов")
+        browser.Choose("DropDownList3", "Не исполненные")
+        Assert.Equal({4, 3, 1}, browser.Rows())
+        browser.Choose("DropDownList3", "На контроле")
+        Assert.Equal({1}, browser.Rows())
+        browser.Choose("DropDownList3", "Исполненные")
+        Assert.Equal({2}, browser.Rows())
+        browser.Choose("DropDownList3", "Все")
+        Assert.Equal({4, 3, 2, 1}, browser.Rows())
+    End Sub
+
+    <Fact>
+    Public Sub SearchListsMatchingRowsAlsoOnNextVisit()
+        Dim browser = SignedIn("Иванов")
+        browser.PostBack("", "", "TextBox1", "Аренд", "Button22", "Найти")
+        Assert.Equal({2}, browser.Rows())
+        browser.Open("Default.aspx")
+        Assert.Equal({2}, browser.Rows())
+    End Sub
+
+    <Fact>
+    Public Sub PageAndSortComeBackOnNextVisit()
+        Dim browser = SignedIn("Иванов")
+        browser.Choose("DropDownList1", "Исходящие")
+        browser.PostBack("GridView2", "Sort$nmm")
+        Assert.Equal({1}.Concat(Enumerable.Range(100, 9)), browser.Rows())
+        browser.PostBack("GridView2", "Page$2")
+        Assert.Equal({109, 110, 111}, browser.Rows())
+        browser.Open("Default.aspx")
+        Assert.Equal({109, 110, 111}, browser.Rows())
+    End Sub
+
+    <Fact>
+    Public Sub RegisterNumberSortsAsNumberOnlyWithoutPrefixOrSuffix()
+        Dim browser = SignedIn("Иванов")
+        browser.PostBack("GridView1", "Sort$nmm")
+        Assert.Equal({4, 1, 2, 3}, browser.Rows())
+        ' Организация Б has a prefix, so its register numbers sort as text.
+        browser.Choose("DropDownList2", "Организация Б")
+        Assert.Contains("Sort$nmestonah", browser.Page)
+        browser.Choose("DropDownList2", "Организация А")
+        Assert.Contains("Sort$nmm", browser.Page)
+        Assert.DoesNotContain("Sort$nmestonah", browser.Page)
     End Sub
 End Class
