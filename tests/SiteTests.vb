@@ -1,3 +1,4 @@
+Imports System.Text
 Imports Xunit
 
 ' Each test signs in afresh, so no test depends on the session of another.
@@ -124,5 +125,80 @@ Public Class SiteTests
         browser.Choose("DropDownList2", "Организация А")
         Assert.Contains("Sort$nmm", browser.Page)
         Assert.DoesNotContain("Sort$nmestonah", browser.Page)
+    End Sub
+
+    <Fact>
+    Public Sub CardOfEachTypeShowsItsFields()
+        Dim browser = SignedIn("Иванов")
+        browser.Open("Default.aspx?id=1")
+        Assert.Equal("Поставка", browser.Label("Temavx"))
+        Assert.Equal("Да", browser.Label("Ktrvx"))
+        Assert.Equal("Ежемесячно", browser.Label("Periodvx"))
+        browser.Choose("DropDownList1", "Исходящие")
+        browser.Open("Default.aspx?id=1")
+        Assert.Equal("1 б", browser.Label("Nomeris"))
+        Assert.Equal("ООО Ромашка, ЗАО Лютик, ИП Васильев", browser.Label("Polis"))
+        Assert.Equal("Ежеквартально", browser.Label("Periodis"))
+        browser.Choose("DropDownList1", "Внутренние")
+        browser.Open("Default.aspx?id=1")
+        Assert.Equal("Сидоров", browser.Label("Polvnu"))
+        Assert.Equal("Всем отделам", browser.Label("Rasprvnu"))
+        Assert.Equal("Нет", browser.Label("Konvn"))
+        Assert.Equal("Ежегодно", browser.Label("Periodvn"))
+    End Sub
+
+    <Fact>
+    Public Sub DocumentBarredByLevelGivesTheListBack()
+        Dim browser = SignedIn("Петров")
+        browser.Open("Default.aspx?id=4")
+        Assert.DoesNotContain("id=""Panel4""", browser.Page)
+        Assert.Equal({2, 1}, browser.Rows())
+        ' A file of that document shows no download button either.
+        browser.Open("Default.aspx?if=14")
+        Assert.Null(browser.ButtonText("Button8"))
+        browser.Open("Default.aspx?id=1")
+        Assert.Contains("id=""Panel4""", browser.Page)
+    End Sub
+
+    <Theory>
+    <InlineData("Входящие", "if=11", "Button8", "скан.pdf", "fotvx")>
+    <InlineData("Входящие", "ip=12", "Button3", "приложение.pdf", "vxpril")>
+    <InlineData("Входящие", "ig=13", "Button5", "ответ.doc", "avxof")>
+    <InlineData("Исходящие", "if=21", "Button1", "исх.pdf", "fotis")>
+    <InlineData("Исходящие", "ig=23", "Button6", "исх-ответ.doc", "aisof")>
+    <InlineData("Внутренние", "if=31", "Button2", "вн.pdf", "fotvnu")>
+    <InlineData("Внутренние", "ip=32", "Button4", "вн-приложение.pdf", "vnpril")>
+    <InlineData("Внутренние", "ig=33", "Button7", "вн-ответ.doc", "avnof")>
+    Public Sub FileOfEachKindDownloads(type As String, query As String, button As String, name As String, bytes As String)
+        Dim browser = SignedIn("Иванов")
+        browser.Choose("DropDownList1", type)
+        browser.Open("Default.aspx?id=1")
+        browser.Open("Default.aspx?" & query)
+        Assert.Equal("Открыть файл " & name, browser.ButtonText(button))
+        AssertDownload(browser, button, name, bytes)
+    End Sub
+
+    <Fact>
+    Public Sub CardsOwnFileDownloadsAndBlankOneHasNoButton()
+        Dim browser = SignedIn("Иванов")
+        browser.Open("Default.aspx?id=1")
+        AssertDownload(browser, "Button9", "карточка.txt", "filevx")
+        browser.Open("Default.aspx?id=2")
+        Assert.Null(browser.ButtonText("Button9"))
+        browser.Choose("DropDownList1", "Исходящие")
+        browser.Open("Default.aspx?id=1")
+        AssertDownload(browser, "Button10", "исходящий.txt", "fileis")
+        ' A browser stays on the card after a download.
+        browser.Open("Default.aspx")
+        browser.Choose("DropDownList1", "Внутренние")
+        browser.Open("Default.aspx?id=1")
+        AssertDownload(browser, "Button11", "внутренний.txt", "filevnu")
+    End Sub
+
+    Private Shared Sub AssertDownload(browser As Browser, button As String, name As String, bytes As String)
+        browser.Click(button)
+        Assert.Equal("attachment", browser.Response.Content.Headers.ContentDisposition.DispositionType)
+        Assert.Equal(name, browser.Response.Content.Headers.ContentDisposition.FileNameStar)
+        Assert.Equal(Encoding.ASCII.GetBytes(bytes), browser.Response.Content.ReadAsByteArrayAsync().Result)
     End Sub
 End Class

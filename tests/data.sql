@@ -22,3 +22,14 @@ INSERT INTO ish (nomis, org, nmestonah, tema) SELECT g, 1, g::text, 'Исход�
 INSERT INTO vnu (nomis, org, nmestonah, datt0, poluch, pol, ispol, tema, period, datisp0, foto2) VALUES
     (1, 1, '1', '04.04.2026', 'Сидоров', 'Всем отделам', 'Козлов', 'Приказ', 3, '10.04.2026', 'внутренний.txt');
 
+INSERT INTO fotvx VALUES (11, 1, 'скан.pdf', 'fotvx'), (14, 4, 'счёт.pdf', 'fotvx4');
+INSERT INTO vxpril VALUES (12, 1, 'приложение.pdf', 'vxpril');
+INSERT INTO avxof VALUES (13, 1, 'ответ.doc', 'avxof');
+INSERT INTO fotis VALUES (21, 1, 'исх.pdf', 'fotis');
+INSERT INTO aisof VALUES (23, 1, 'исх-ответ.doc', 'aisof');
+INSERT INTO fotvnu VALUES (31, 1, 'вн.pdf', 'fotvnu');
+INSERT INTO vnpril VALUES (32, 1, 'вн-приложение.pdf', 'vnpril');
+INSERT INTO avnof VALUES (33, 1, 'вн-ответ.doc', 'avnof');
+INSERT INTO filevx VALUES (1, 'filevx');
+INSERT INTO fileis VALUES (1, 'fileis');
+INSERT INTO filevnu VALUES (1, 'filevnu');
