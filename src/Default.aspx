@@ -50,7 +50,7 @@
                         <asp:SessionParameter Name="bassa" SessionField="baas" Type="Decimal" />
                         <asp:SessionParameter Name="uusa" SessionField="uus" Type="String" />
                         <asp:SessionParameter Name="adda" SessionField="aad" Type="String" />
-                        <asp:SessionParameter Name="serch" SessionField="serr" Type="String" />
+                        <asp:SessionParameter Name="serch" SessionField="serr" Type="String" ConvertEmptyStringToNull="false" DefaultValue="" />
                     </SelectParameters>
                 </asp:SqlDataSource>
                 <asp:GridView ID="GridView2" runat="server" DataSourceID="SqlDataSource2" AutoGenerateColumns="false"
@@ -70,7 +70,7 @@
                         <asp:SessionParameter Name="bassa" SessionField="baas" Type="Decimal" />
                         <asp:SessionParameter Name="uusa" SessionField="uus" Type="String" />
                         <asp:SessionParameter Name="adda" SessionField="aad" Type="String" />
-                        <asp:SessionParameter Name="serch" SessionField="serr" Type="String" />
+                        <asp:SessionParameter Name="serch" SessionField="serr" Type="String" ConvertEmptyStringToNull="false" DefaultValue="" />
                     </SelectParameters>
                 </asp:SqlDataSource>
                 <asp:GridView ID="GridView3" runat="server" DataSourceID="SqlDataSource3" AutoGenerateColumns="false"
@@ -90,7 +90,7 @@
                         <asp:SessionParameter Name="bassa" SessionField="baas" Type="Decimal" />
                         <asp:SessionParameter Name="uusa" SessionField="uus" Type="String" />
                         <asp:SessionParameter Name="adda" SessionField="aad" Type="String" />
-                        <asp:SessionParameter Name="serch" SessionField="serr" Type="String" />
+                        <asp:SessionParameter Name="serch" SessionField="serr" Type="String" ConvertEmptyStringToNull="false" DefaultValue="" />
                     </SelectParameters>
                 </asp:SqlDataSource>
             </asp:Panel>

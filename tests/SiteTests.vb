@@ -100,6 +100,9 @@ Public Class SiteTests
         Assert.Equal({2}, browser.Rows())
         browser.Open("Default.aspx")
         Assert.Equal({2}, browser.Rows())
+        ' An empty search lists every row again.
+        browser.PostBack("", "", "TextBox1", "", "Button22", "Найти")
+        Assert.Equal({4, 3, 2, 1}, browser.Rows())
     End Sub
 
     <Fact>
