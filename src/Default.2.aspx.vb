@@ -449,24 +449,16 @@ Partial Public Class _Default
                 End If
             Else
                 ' On postback, a type that differs from Session("jura0") means the user switched
-                ' type. The stored number for the key named in the current URL is then reset.
+                ' type. All four stored numbers are then reset, whatever the current URL holds.
                 ' Otherwise a number picked under one type would be looked up in another type's
                 ' tables, because all three types share the same session keys.
                 If filter <> DropDownList1.SelectedValue Then
 
                     If filter = "Входящие" Or filter = "Исходящие" Or filter = "Внутренние" Then
-                        If cc = "id=" Then
-                            Session("nini") = 0
-                        End If
-                        If cc = "if=" Then
-                            Session("nfnf") = 0
-                        End If
-                        If cc = "ip=" Then
-                            Session("nfnfp") = 0
-                        End If
-                        If cc = "ig=" Then
-                            Session("nfnfg") = 0
-                        End If
+                        Session("nini") = 0
+                        Session("nfnf") = 0
+                        Session("nfnfp") = 0
+                        Session("nfnfg") = 0
 
 
                     End If
@@ -1847,10 +1839,12 @@ Partial Public Class _Default
             End If
 
             ' DropDownList1 is empty when all three rights were removed above. The request then
-            ' clears Session("nini") and redirects to the bare page.
+            ' clears Session("nini") and, unless it is already at the bare page, redirects there.
             If DropDownList1.SelectedValue = "" Then
                 Session("nini") = 0
-                Response.Redirect("Default.aspx")
+                If Right(Request.Url.AbsoluteUri.ToString, 4) <> "aspx" Then
+                    Response.Redirect("Default.aspx")
+                End If
             End If
 
             ' Session("filter") restores the status list on first load, but only for its four

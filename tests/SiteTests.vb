@@ -161,6 +161,14 @@ Public Class SiteTests
         Assert.Null(browser.ButtonText("Button8"))
         browser.Open("Default.aspx?id=1")
         Assert.Contains("id=""Panel4""", browser.Page)
+        ' An outgoing list posted back after that card, as from a second tab, must not show the
+        ' outgoing document with the same number, which Петров may not see.
+        Dim outgoing = browser.Choose("DropDownList1", "Исходящие")
+        browser.Choose("DropDownList1", "Входящие")
+        browser.Open("Default.aspx?id=1")
+        browser.Page = outgoing
+        browser.PostBack("", "")
+        Assert.DoesNotContain("id=""Panel5""", browser.Page)
     End Sub
 
     <Theory>
