@@ -62,85 +62,70 @@ Partial Public Class _Default
 
         Dim str_X1 As String
 
-        If (300 > 0) Then
-            Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
-                Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
-                conn.Open()
-                ' Each fstream value must be boolean, or GetBoolean throws before any file is
-                ' looked up.
-                Dim dr As NpgsqlDataReader = cmd.ExecuteReader()
-                If dr.HasRows Then
-                    Do While dr.Read()
-                        Console.WriteLine(dr.GetBoolean(0))
-                        Dim flstr As Boolean = dr.GetBoolean(0)
-                    Loop
-                Else
-                    Console.WriteLine("No rows found.")
-                End If
-                ' The reader must be closed before the next command runs, because Npgsql allows
-                ' only one open reader per connection.
-                dr.Close()
+        Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
+            Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
+            conn.Open()
+            ' Each fstream value must be boolean, or GetBoolean throws before any file is
+            ' looked up.
+            Dim dr As NpgsqlDataReader = cmd.ExecuteReader()
+            If dr.HasRows Then
+                Do While dr.Read()
+                    Console.WriteLine(dr.GetBoolean(0))
+                Loop
+            Else
+                Console.WriteLine("No rows found.")
+            End If
+            ' The reader must be closed before the next command runs, because Npgsql allows
+            ' only one open reader per connection.
+            dr.Close()
 
-                ' Str of a positive number adds a leading space, so Str(42) gives " 42" and the
-                ' query reads "dopn =  42", which PostgreSQL accepts. The selected record comes
-                ' from Session("nfnf").
-                cmd = New NpgsqlCommand("SELECT foto0, put FROM fotvx where dopn = " & Str(Session("nfnf")) & ";", conn)
-                dr = cmd.ExecuteReader()
-                If dr.HasRows Then
-                    Do While dr.Read()
+            ' Str of a positive number adds a leading space, so Str(42) gives " 42" and the
+            ' query reads "dopn =  42", which PostgreSQL accepts. The selected record comes
+            ' from Session("nfnf").
+            cmd = New NpgsqlCommand("SELECT foto0, put FROM fotvx where dopn = " & Str(Session("nfnf")) & ";", conn)
+            dr = cmd.ExecuteReader()
+            If dr.HasRows Then
+                Do While dr.Read()
 
-                        ' The put column must not be NULL for any returned row, because GetString
-                        ' throws on NULL before the byte check below.
-                        str_X1 = dr.GetString(1)
+                    ' The put column must not be NULL for any returned row, because GetString
+                    ' throws on NULL before the byte check below.
+                    str_X1 = dr.GetString(1)
 
-                        ' Rows with no stored bytes are only logged and the loop moves on. When no
-                        ' row has bytes, no download is sent and the page renders normally.
-                        If dr.IsDBNull(0) Then
-                            Console.WriteLine("{0} is unavailable.", str_X1)
-                        Else
+                    ' Rows with no stored bytes are only logged and the loop moves on. When no
+                    ' row has bytes, no download is sent and the page renders normally.
+                    If dr.IsDBNull(0) Then
+                        Console.WriteLine("{0} is unavailable.", str_X1)
+                    Else
 
-                            Dim deec As Integer
-                            Dim deecrev As String
+                        ' Clear drops any page markup already buffered, so the file bytes are
+                        ' the whole body. Buffering keeps the headers open for change until
+                        ' the response ends.
+                        Response.Clear()
+                        Response.Buffer = True
+                        Response.ContentType = "application/octet-stream"
+                        Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
+                        Response.Charset = ""
+                        Response.Cache.SetCacheability(HttpCacheability.NoCache)
 
+                        Response.BinaryWrite(dr.GetValue(0))
+                        ' Response.End stops the request at this point, so at most one file is
+                        ' sent per click. The first row with non-null bytes wins. Later rows
+                        ' and the Close calls are not reached on this path, and the connection
+                        ' is released by Using while the request unwinds.
+                        Response.End()
 
-                            ' Example: for "scan.pdf" deec is 5 and deecrev is "pdf". A name with
-                            ' no dot gives deec 0 and deecrev equal to the whole trimmed name.
-                            deec = InStrRev(Trim(str_X1), ".")
-                            deecrev = Right(Trim(str_X1), Len(Trim(str_X1)) - deec)
+                    End If
 
-                            ' Clear drops any page markup already buffered, so the file bytes are
-                            ' the whole body. Buffering keeps the headers open for change until
-                            ' the response ends.
-                            Response.Clear()
-                            Response.Buffer = True
-                            Response.ContentType = "application/octet-stream"
-                            Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
-                            Response.Charset = ""
-                            Response.Cache.SetCacheability(HttpCacheability.NoCache)
+                Loop
+            Else
 
-                            Response.BinaryWrite(dr.GetValue(0))
-                            ' Response.End stops the request at this point, so at most one file is
-                            ' sent per click. The first row with non-null bytes wins. Later rows,
-                            ' the Close calls and the Return are not reached on this path, and the
-                            ' connection is released by Using while the request unwinds.
-                            Response.End()
+                Console.WriteLine("No records returned.")
 
-                        End If
+            End If
+            dr.Close()
 
-                    Loop
-                Else
-
-                    Console.WriteLine("No records returned.")
-
-                End If
-                dr.Close()
-
-                conn.Close()
-            End Using
-            Return
-        End If
-
-
+            conn.Close()
+        End Using
     End Sub
 
     Protected Sub SaveFileFS1File(sender As Object, e As EventArgs)
@@ -148,66 +133,53 @@ Partial Public Class _Default
 
         Dim str_X1 As String
 
-        If (300 > 0) Then
-            Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
-                Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
-                conn.Open()
-                Dim dr As NpgsqlDataReader = cmd.ExecuteReader()
-                If dr.HasRows Then
-                    Do While dr.Read()
-                        Console.WriteLine(dr.GetBoolean(0))
-                        Dim flstr As Boolean = dr.GetBoolean(0)
-                    Loop
-                Else
-                    Console.WriteLine("No rows found.")
-                End If
-                dr.Close()
+        Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
+            Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
+            conn.Open()
+            Dim dr As NpgsqlDataReader = cmd.ExecuteReader()
+            If dr.HasRows Then
+                Do While dr.Read()
+                    Console.WriteLine(dr.GetBoolean(0))
+                Loop
+            Else
+                Console.WriteLine("No rows found.")
+            End If
+            dr.Close()
 
-                ' Same flow as SaveFileFSFile, reading from fotis and keyed by Session("nfnf").
-                cmd = New NpgsqlCommand("SELECT foto0, put FROM fotis where dopn = " & Str(Session("nfnf")) & ";", conn)
-                dr = cmd.ExecuteReader()
-                If dr.HasRows Then
-                    Do While dr.Read()
+            ' Same flow as SaveFileFSFile, reading from fotis and keyed by Session("nfnf").
+            cmd = New NpgsqlCommand("SELECT foto0, put FROM fotis where dopn = " & Str(Session("nfnf")) & ";", conn)
+            dr = cmd.ExecuteReader()
+            If dr.HasRows Then
+                Do While dr.Read()
 
-                        str_X1 = dr.GetString(1)
+                    str_X1 = dr.GetString(1)
 
-                        If dr.IsDBNull(0) Then
-                            Console.WriteLine("{0} is unavailable.", str_X1)
-                        Else
+                    If dr.IsDBNull(0) Then
+                        Console.WriteLine("{0} is unavailable.", str_X1)
+                    Else
 
-                            Dim deec As Integer
-                            Dim deecrev As String
+                        Response.Clear()
+                        Response.Buffer = True
+                        Response.ContentType = "application/octet-stream"
+                        Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
+                        Response.Charset = ""
+                        Response.Cache.SetCacheability(HttpCacheability.NoCache)
 
+                        Response.BinaryWrite(dr.GetValue(0))
+                        Response.End()
 
-                            deec = InStrRev(Trim(str_X1), ".")
-                            deecrev = Right(Trim(str_X1), Len(Trim(str_X1)) - deec)
+                    End If
 
-                            Response.Clear()
-                            Response.Buffer = True
-                            Response.ContentType = "application/octet-stream"
-                            Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
-                            Response.Charset = ""
-                            Response.Cache.SetCacheability(HttpCacheability.NoCache)
+                Loop
+            Else
 
-                            Response.BinaryWrite(dr.GetValue(0))
-                            Response.End()
+                Console.WriteLine("No records returned.")
 
-                        End If
+            End If
+            dr.Close()
 
-                    Loop
-                Else
-
-                    Console.WriteLine("No records returned.")
-
-                End If
-                dr.Close()
-
-                conn.Close()
-            End Using
-            Return
-        End If
-
-
+            conn.Close()
+        End Using
     End Sub
 
     Protected Sub SaveFileFS2File(sender As Object, e As EventArgs)
@@ -215,66 +187,53 @@ Partial Public Class _Default
 
         Dim str_X1 As String
 
-        If (300 > 0) Then
-            Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
-                Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
-                conn.Open()
-                Dim dr As NpgsqlDataReader = cmd.ExecuteReader()
-                If dr.HasRows Then
-                    Do While dr.Read()
-                        Console.WriteLine(dr.GetBoolean(0))
-                        Dim flstr As Boolean = dr.GetBoolean(0)
-                    Loop
-                Else
-                    Console.WriteLine("No rows found.")
-                End If
-                dr.Close()
+        Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
+            Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
+            conn.Open()
+            Dim dr As NpgsqlDataReader = cmd.ExecuteReader()
+            If dr.HasRows Then
+                Do While dr.Read()
+                    Console.WriteLine(dr.GetBoolean(0))
+                Loop
+            Else
+                Console.WriteLine("No rows found.")
+            End If
+            dr.Close()
 
-                ' Same flow as SaveFileFSFile, reading from fotvnu and keyed by Session("nfnf").
-                cmd = New NpgsqlCommand("SELECT foto0, put FROM fotvnu where dopn = " & Str(Session("nfnf")) & ";", conn)
-                dr = cmd.ExecuteReader()
-                If dr.HasRows Then
-                    Do While dr.Read()
+            ' Same flow as SaveFileFSFile, reading from fotvnu and keyed by Session("nfnf").
+            cmd = New NpgsqlCommand("SELECT foto0, put FROM fotvnu where dopn = " & Str(Session("nfnf")) & ";", conn)
+            dr = cmd.ExecuteReader()
+            If dr.HasRows Then
+                Do While dr.Read()
 
-                        str_X1 = dr.GetString(1)
+                    str_X1 = dr.GetString(1)
 
-                        If dr.IsDBNull(0) Then
-                            Console.WriteLine("{0} is unavailable.", str_X1)
-                        Else
+                    If dr.IsDBNull(0) Then
+                        Console.WriteLine("{0} is unavailable.", str_X1)
+                    Else
 
-                            Dim deec As Integer
-                            Dim deecrev As String
+                        Response.Clear()
+                        Response.Buffer = True
+                        Response.ContentType = "application/octet-stream"
+                        Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
+                        Response.Charset = ""
+                        Response.Cache.SetCacheability(HttpCacheability.NoCache)
 
+                        Response.BinaryWrite(dr.GetValue(0))
+                        Response.End()
 
-                            deec = InStrRev(Trim(str_X1), ".")
-                            deecrev = Right(Trim(str_X1), Len(Trim(str_X1)) - deec)
+                    End If
 
-                            Response.Clear()
-                            Response.Buffer = True
-                            Response.ContentType = "application/octet-stream"
-                            Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
-                            Response.Charset = ""
-                            Response.Cache.SetCacheability(HttpCacheability.NoCache)
+                Loop
+            Else
 
-                            Response.BinaryWrite(dr.GetValue(0))
-                            Response.End()
+                Console.WriteLine("No records returned.")
 
-                        End If
+            End If
+            dr.Close()
 
-                    Loop
-                Else
-
-                    Console.WriteLine("No records returned.")
-
-                End If
-                dr.Close()
-
-                conn.Close()
-            End Using
-            Return
-        End If
-
-
+            conn.Close()
+        End Using
     End Sub
 
     Protected Sub SaveFileFS3File(sender As Object, e As EventArgs)
@@ -283,67 +242,54 @@ Partial Public Class _Default
 
         Dim str_X1 As String
 
-        If (300 > 0) Then
-            Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
-                Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
-                conn.Open()
-                Dim dr As NpgsqlDataReader = cmd.ExecuteReader()
-                If dr.HasRows Then
-                    Do While dr.Read()
-                        Console.WriteLine(dr.GetBoolean(0))
-                        Dim flstr As Boolean = dr.GetBoolean(0)
-                    Loop
-                Else
-                    Console.WriteLine("No rows found.")
-                End If
-                dr.Close()
+        Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
+            Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
+            conn.Open()
+            Dim dr As NpgsqlDataReader = cmd.ExecuteReader()
+            If dr.HasRows Then
+                Do While dr.Read()
+                    Console.WriteLine(dr.GetBoolean(0))
+                Loop
+            Else
+                Console.WriteLine("No rows found.")
+            End If
+            dr.Close()
 
-                ' Same flow as SaveFileFSFile, keyed by Session("nfnfp") on nono. The file name
-                ' comes from the pdf column, which must not be NULL.
-                cmd = New NpgsqlCommand("SELECT foto0, pdf FROM vxpril where nono = " & Str(Session("nfnfp")) & ";", conn)
-                dr = cmd.ExecuteReader()
-                If dr.HasRows Then
-                    Do While dr.Read()
+            ' Same flow as SaveFileFSFile, keyed by Session("nfnfp") on nono. The file name
+            ' comes from the pdf column, which must not be NULL.
+            cmd = New NpgsqlCommand("SELECT foto0, pdf FROM vxpril where nono = " & Str(Session("nfnfp")) & ";", conn)
+            dr = cmd.ExecuteReader()
+            If dr.HasRows Then
+                Do While dr.Read()
 
-                        str_X1 = dr.GetString(1)
+                    str_X1 = dr.GetString(1)
 
-                        If dr.IsDBNull(0) Then
-                            Console.WriteLine("{0} is unavailable.", str_X1)
-                        Else
+                    If dr.IsDBNull(0) Then
+                        Console.WriteLine("{0} is unavailable.", str_X1)
+                    Else
 
-                            Dim deec As Integer
-                            Dim deecrev As String
+                        Response.Clear()
+                        Response.Buffer = True
+                        Response.ContentType = "application/octet-stream"
+                        Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
+                        Response.Charset = ""
+                        Response.Cache.SetCacheability(HttpCacheability.NoCache)
 
+                        Response.BinaryWrite(dr.GetValue(0))
+                        Response.End()
 
-                            deec = InStrRev(Trim(str_X1), ".")
-                            deecrev = Right(Trim(str_X1), Len(Trim(str_X1)) - deec)
+                    End If
 
-                            Response.Clear()
-                            Response.Buffer = True
-                            Response.ContentType = "application/octet-stream"
-                            Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
-                            Response.Charset = ""
-                            Response.Cache.SetCacheability(HttpCacheability.NoCache)
+                Loop
+            Else
 
-                            Response.BinaryWrite(dr.GetValue(0))
-                            Response.End()
+                Console.WriteLine("No records returned.")
 
-                        End If
+            End If
+            dr.Close()
 
-                    Loop
-                Else
-
-                    Console.WriteLine("No records returned.")
-
-                End If
-                dr.Close()
-
-                conn.Close()
-            End Using
-            Return
-        End If
-
-
+            conn.Close()
+        End Using
     End Sub
 
     Protected Sub SaveFileFS4File(sender As Object, e As EventArgs)
@@ -351,66 +297,53 @@ Partial Public Class _Default
 
         Dim str_X1 As String
 
-        If (300 > 0) Then
-            Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
-                Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
-                conn.Open()
-                Dim dr As NpgsqlDataReader = cmd.ExecuteReader()
-                If dr.HasRows Then
-                    Do While dr.Read()
-                        Console.WriteLine(dr.GetBoolean(0))
-                        Dim flstr As Boolean = dr.GetBoolean(0)
-                    Loop
-                Else
-                    Console.WriteLine("No rows found.")
-                End If
-                dr.Close()
+        Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
+            Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
+            conn.Open()
+            Dim dr As NpgsqlDataReader = cmd.ExecuteReader()
+            If dr.HasRows Then
+                Do While dr.Read()
+                    Console.WriteLine(dr.GetBoolean(0))
+                Loop
+            Else
+                Console.WriteLine("No rows found.")
+            End If
+            dr.Close()
 
-                ' Same flow as SaveFileFS3File, reading from vnpril.
-                cmd = New NpgsqlCommand("SELECT foto0, pdf FROM vnpril where nono = " & Str(Session("nfnfp")) & ";", conn)
-                dr = cmd.ExecuteReader()
-                If dr.HasRows Then
-                    Do While dr.Read()
+            ' Same flow as SaveFileFS3File, reading from vnpril.
+            cmd = New NpgsqlCommand("SELECT foto0, pdf FROM vnpril where nono = " & Str(Session("nfnfp")) & ";", conn)
+            dr = cmd.ExecuteReader()
+            If dr.HasRows Then
+                Do While dr.Read()
 
-                        str_X1 = dr.GetString(1)
+                    str_X1 = dr.GetString(1)
 
-                        If dr.IsDBNull(0) Then
-                            Console.WriteLine("{0} is unavailable.", str_X1)
-                        Else
+                    If dr.IsDBNull(0) Then
+                        Console.WriteLine("{0} is unavailable.", str_X1)
+                    Else
 
-                            Dim deec As Integer
-                            Dim deecrev As String
+                        Response.Clear()
+                        Response.Buffer = True
+                        Response.ContentType = "application/octet-stream"
+                        Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
+                        Response.Charset = ""
+                        Response.Cache.SetCacheability(HttpCacheability.NoCache)
 
+                        Response.BinaryWrite(dr.GetValue(0))
+                        Response.End()
 
-                            deec = InStrRev(Trim(str_X1), ".")
-                            deecrev = Right(Trim(str_X1), Len(Trim(str_X1)) - deec)
+                    End If
 
-                            Response.Clear()
-                            Response.Buffer = True
-                            Response.ContentType = "application/octet-stream"
-                            Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
-                            Response.Charset = ""
-                            Response.Cache.SetCacheability(HttpCacheability.NoCache)
+                Loop
+            Else
 
-                            Response.BinaryWrite(dr.GetValue(0))
-                            Response.End()
+                Console.WriteLine("No records returned.")
 
-                        End If
+            End If
+            dr.Close()
 
-                    Loop
-                Else
-
-                    Console.WriteLine("No records returned.")
-
-                End If
-                dr.Close()
-
-                conn.Close()
-            End Using
-            Return
-        End If
-
-
+            conn.Close()
+        End Using
     End Sub
 
     Protected Sub SaveFileFS5File(sender As Object, e As EventArgs)
@@ -418,67 +351,54 @@ Partial Public Class _Default
 
         Dim str_X1 As String
 
-        If (300 > 0) Then
-            Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
-                Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
-                conn.Open()
-                Dim dr As NpgsqlDataReader = cmd.ExecuteReader()
-                If dr.HasRows Then
-                    Do While dr.Read()
-                        Console.WriteLine(dr.GetBoolean(0))
-                        Dim flstr As Boolean = dr.GetBoolean(0)
-                    Loop
-                Else
-                    Console.WriteLine("No rows found.")
-                End If
-                dr.Close()
+        Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
+            Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
+            conn.Open()
+            Dim dr As NpgsqlDataReader = cmd.ExecuteReader()
+            If dr.HasRows Then
+                Do While dr.Read()
+                    Console.WriteLine(dr.GetBoolean(0))
+                Loop
+            Else
+                Console.WriteLine("No rows found.")
+            End If
+            dr.Close()
 
-                ' Same flow as SaveFileFSFile, keyed by Session("nfnfg"). The file name comes from
-                ' foto1, which must not be NULL.
-                cmd = New NpgsqlCommand("SELECT foto0, foto1 FROM avxof where dopn = " & Str(Session("nfnfg")) & ";", conn)
-                dr = cmd.ExecuteReader()
-                If dr.HasRows Then
-                    Do While dr.Read()
+            ' Same flow as SaveFileFSFile, keyed by Session("nfnfg"). The file name comes from
+            ' foto1, which must not be NULL.
+            cmd = New NpgsqlCommand("SELECT foto0, foto1 FROM avxof where dopn = " & Str(Session("nfnfg")) & ";", conn)
+            dr = cmd.ExecuteReader()
+            If dr.HasRows Then
+                Do While dr.Read()
 
-                        str_X1 = dr.GetString(1)
+                    str_X1 = dr.GetString(1)
 
-                        If dr.IsDBNull(0) Then
-                            Console.WriteLine("{0} is unavailable.", str_X1)
-                        Else
+                    If dr.IsDBNull(0) Then
+                        Console.WriteLine("{0} is unavailable.", str_X1)
+                    Else
 
-                            Dim deec As Integer
-                            Dim deecrev As String
+                        Response.Clear()
+                        Response.Buffer = True
+                        Response.ContentType = "application/octet-stream"
+                        Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
+                        Response.Charset = ""
+                        Response.Cache.SetCacheability(HttpCacheability.NoCache)
 
+                        Response.BinaryWrite(dr.GetValue(0))
+                        Response.End()
 
-                            deec = InStrRev(Trim(str_X1), ".")
-                            deecrev = Right(Trim(str_X1), Len(Trim(str_X1)) - deec)
+                    End If
 
-                            Response.Clear()
-                            Response.Buffer = True
-                            Response.ContentType = "application/octet-stream"
-                            Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
-                            Response.Charset = ""
-                            Response.Cache.SetCacheability(HttpCacheability.NoCache)
+                Loop
+            Else
 
-                            Response.BinaryWrite(dr.GetValue(0))
-                            Response.End()
+                Console.WriteLine("No records returned.")
 
-                        End If
+            End If
+            dr.Close()
 
-                    Loop
-                Else
-
-                    Console.WriteLine("No records returned.")
-
-                End If
-                dr.Close()
-
-                conn.Close()
-            End Using
-            Return
-        End If
-
-
+            conn.Close()
+        End Using
     End Sub
 
     Protected Sub SaveFileFS6File(sender As Object, e As EventArgs)
@@ -486,66 +406,53 @@ Partial Public Class _Default
 
         Dim str_X1 As String
 
-        If (300 > 0) Then
-            Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
-                Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
-                conn.Open()
-                Dim dr As NpgsqlDataReader = cmd.ExecuteReader()
-                If dr.HasRows Then
-                    Do While dr.Read()
-                        Console.WriteLine(dr.GetBoolean(0))
-                        Dim flstr As Boolean = dr.GetBoolean(0)
-                    Loop
-                Else
-                    Console.WriteLine("No rows found.")
-                End If
-                dr.Close()
+        Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
+            Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
+            conn.Open()
+            Dim dr As NpgsqlDataReader = cmd.ExecuteReader()
+            If dr.HasRows Then
+                Do While dr.Read()
+                    Console.WriteLine(dr.GetBoolean(0))
+                Loop
+            Else
+                Console.WriteLine("No rows found.")
+            End If
+            dr.Close()
 
-                ' Same flow as SaveFileFS5File, reading from aisof.
-                cmd = New NpgsqlCommand("SELECT foto0, foto1 FROM aisof where dopn = " & Str(Session("nfnfg")) & ";", conn)
-                dr = cmd.ExecuteReader()
-                If dr.HasRows Then
-                    Do While dr.Read()
+            ' Same flow as SaveFileFS5File, reading from aisof.
+            cmd = New NpgsqlCommand("SELECT foto0, foto1 FROM aisof where dopn = " & Str(Session("nfnfg")) & ";", conn)
+            dr = cmd.ExecuteReader()
+            If dr.HasRows Then
+                Do While dr.Read()
 
-                        str_X1 = dr.GetString(1)
+                    str_X1 = dr.GetString(1)
 
-                        If dr.IsDBNull(0) Then
-                            Console.WriteLine("{0} is unavailable.", str_X1)
-                        Else
+                    If dr.IsDBNull(0) Then
+                        Console.WriteLine("{0} is unavailable.", str_X1)
+                    Else
 
-                            Dim deec As Integer
-                            Dim deecrev As String
+                        Response.Clear()
+                        Response.Buffer = True
+                        Response.ContentType = "application/octet-stream"
+                        Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
+                        Response.Charset = ""
+                        Response.Cache.SetCacheability(HttpCacheability.NoCache)
 
+                        Response.BinaryWrite(dr.GetValue(0))
+                        Response.End()
 
-                            deec = InStrRev(Trim(str_X1), ".")
-                            deecrev = Right(Trim(str_X1), Len(Trim(str_X1)) - deec)
+                    End If
 
-                            Response.Clear()
-                            Response.Buffer = True
-                            Response.ContentType = "application/octet-stream"
-                            Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
-                            Response.Charset = ""
-                            Response.Cache.SetCacheability(HttpCacheability.NoCache)
+                Loop
+            Else
 
-                            Response.BinaryWrite(dr.GetValue(0))
-                            Response.End()
+                Console.WriteLine("No records returned.")
 
-                        End If
+            End If
+            dr.Close()
 
-                    Loop
-                Else
-
-                    Console.WriteLine("No records returned.")
-
-                End If
-                dr.Close()
-
-                conn.Close()
-            End Using
-            Return
-        End If
-
-
+            conn.Close()
+        End Using
     End Sub
 
     Protected Sub SaveFileFS7File(sender As Object, e As EventArgs)
@@ -553,66 +460,53 @@ Partial Public Class _Default
 
         Dim str_X1 As String
 
-        If (300 > 0) Then
-            Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
-                Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
-                conn.Open()
-                Dim dr As NpgsqlDataReader = cmd.ExecuteReader()
-                If dr.HasRows Then
-                    Do While dr.Read()
-                        Console.WriteLine(dr.GetBoolean(0))
-                        Dim flstr As Boolean = dr.GetBoolean(0)
-                    Loop
-                Else
-                    Console.WriteLine("No rows found.")
-                End If
-                dr.Close()
+        Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
+            Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
+            conn.Open()
+            Dim dr As NpgsqlDataReader = cmd.ExecuteReader()
+            If dr.HasRows Then
+                Do While dr.Read()
+                    Console.WriteLine(dr.GetBoolean(0))
+                Loop
+            Else
+                Console.WriteLine("No rows found.")
+            End If
+            dr.Close()
 
-                ' Same flow as SaveFileFS5File, reading from avnof.
-                cmd = New NpgsqlCommand("SELECT foto0, foto1 FROM avnof where dopn = " & Str(Session("nfnfg")) & ";", conn)
-                dr = cmd.ExecuteReader()
-                If dr.HasRows Then
-                    Do While dr.Read()
+            ' Same flow as SaveFileFS5File, reading from avnof.
+            cmd = New NpgsqlCommand("SELECT foto0, foto1 FROM avnof where dopn = " & Str(Session("nfnfg")) & ";", conn)
+            dr = cmd.ExecuteReader()
+            If dr.HasRows Then
+                Do While dr.Read()
 
-                        str_X1 = dr.GetString(1)
+                    str_X1 = dr.GetString(1)
 
-                        If dr.IsDBNull(0) Then
-                            Console.WriteLine("{0} is unavailable.", str_X1)
-                        Else
+                    If dr.IsDBNull(0) Then
+                        Console.WriteLine("{0} is unavailable.", str_X1)
+                    Else
 
-                            Dim deec As Integer
-                            Dim deecrev As String
+                        Response.Clear()
+                        Response.Buffer = True
+                        Response.ContentType = "application/octet-stream"
+                        Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
+                        Response.Charset = ""
+                        Response.Cache.SetCacheability(HttpCacheability.NoCache)
 
+                        Response.BinaryWrite(dr.GetValue(0))
+                        Response.End()
 
-                            deec = InStrRev(Trim(str_X1), ".")
-                            deecrev = Right(Trim(str_X1), Len(Trim(str_X1)) - deec)
+                    End If
 
-                            Response.Clear()
-                            Response.Buffer = True
-                            Response.ContentType = "application/octet-stream"
-                            Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
-                            Response.Charset = ""
-                            Response.Cache.SetCacheability(HttpCacheability.NoCache)
+                Loop
+            Else
 
-                            Response.BinaryWrite(dr.GetValue(0))
-                            Response.End()
+                Console.WriteLine("No records returned.")
 
-                        End If
+            End If
+            dr.Close()
 
-                    Loop
-                Else
-
-                    Console.WriteLine("No records returned.")
-
-                End If
-                dr.Close()
-
-                conn.Close()
-            End Using
-            Return
-        End If
-
-
+            conn.Close()
+        End Using
     End Sub
 
     Protected Sub SaveFileFS9File(sender As Object, e As EventArgs)
@@ -620,83 +514,70 @@ Partial Public Class _Default
 
         Dim str_X1 As String
 
-        If (300 > 0) Then
-            Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
-                Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
-                conn.Open()
-                Dim dr As NpgsqlDataReader = cmd.ExecuteReader()
-                If dr.HasRows Then
-                    Do While dr.Read()
-                        Console.WriteLine(dr.GetBoolean(0))
-                        Dim flstr As Boolean = dr.GetBoolean(0)
-                    Loop
-                Else
-                    Console.WriteLine("No rows found.")
-                End If
-                dr.Close()
+        Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
+            Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
+            conn.Open()
+            Dim dr As NpgsqlDataReader = cmd.ExecuteReader()
+            If dr.HasRows Then
+                Do While dr.Read()
+                    Console.WriteLine(dr.GetBoolean(0))
+                Loop
+            Else
+                Console.WriteLine("No rows found.")
+            End If
+            dr.Close()
 
-                ' Here the name and the bytes live in separate tables: the name is read from vx
-                ' first, then the bytes from filevx, both keyed by Session("nini").
-                cmd = New NpgsqlCommand("SELECT foto2 FROM vx where nom = " & Str(Session("nini")) & ";", conn)
-                dr = cmd.ExecuteReader()
-                ' Reset before the read so the name is defined when vx returns no row. In that
-                ' case the download goes out with an empty file name.
-                str_X1 = ""
-                If dr.HasRows Then
-                    Do While dr.Read()
-                        ' When several rows match, the last name read is the one used for every
-                        ' file row below.
-                        str_X1 = dr.GetString(0)
-                    Loop
-                Else
-                    Console.WriteLine("No records returned.")
-                End If
-                dr.Close()
+            ' Here the name and the bytes live in separate tables: the name is read from vx
+            ' first, then the bytes from filevx, both keyed by Session("nini").
+            cmd = New NpgsqlCommand("SELECT foto2 FROM vx where nom = " & Str(Session("nini")) & ";", conn)
+            dr = cmd.ExecuteReader()
+            ' Reset before the read so the name is defined when vx returns no row. In that
+            ' case the download goes out with an empty file name.
+            str_X1 = ""
+            If dr.HasRows Then
+                Do While dr.Read()
+                    ' When several rows match, the last name read is the one used for every
+                    ' file row below.
+                    str_X1 = dr.GetString(0)
+                Loop
+            Else
+                Console.WriteLine("No records returned.")
+            End If
+            dr.Close()
 
-                ' Each byte row is sent under the name taken from vx, not from filevx.
-                cmd = New NpgsqlCommand("SELECT foto0 FROM filevx where nom = " & Str(Session("nini")) & ";", conn)
-                dr = cmd.ExecuteReader()
+            ' Each byte row is sent under the name taken from vx, not from filevx.
+            cmd = New NpgsqlCommand("SELECT foto0 FROM filevx where nom = " & Str(Session("nini")) & ";", conn)
+            dr = cmd.ExecuteReader()
 
-                If dr.HasRows Then
-                    Do While dr.Read()
+            If dr.HasRows Then
+                Do While dr.Read()
 
-                        If dr.IsDBNull(0) Then
-                            Console.WriteLine("{0} is unavailable.", str_X1)
-                        Else
+                    If dr.IsDBNull(0) Then
+                        Console.WriteLine("{0} is unavailable.", str_X1)
+                    Else
 
-                            Dim deec As Integer
-                            Dim deecrev As String
+                        Response.Clear()
+                        Response.Buffer = True
+                        Response.ContentType = "application/octet-stream"
+                        Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
+                        Response.Charset = ""
+                        Response.Cache.SetCacheability(HttpCacheability.NoCache)
 
+                        Response.BinaryWrite(dr.GetValue(0))
+                        Response.End()
 
-                            deec = InStrRev(Trim(str_X1), ".")
-                            deecrev = Right(Trim(str_X1), Len(Trim(str_X1)) - deec)
+                    End If
 
-                            Response.Clear()
-                            Response.Buffer = True
-                            Response.ContentType = "application/octet-stream"
-                            Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
-                            Response.Charset = ""
-                            Response.Cache.SetCacheability(HttpCacheability.NoCache)
+                Loop
+            Else
 
-                            Response.BinaryWrite(dr.GetValue(0))
-                            Response.End()
+                Console.WriteLine("No records returned.")
 
-                        End If
+            End If
+            dr.Close()
 
-                    Loop
-                Else
-
-                    Console.WriteLine("No records returned.")
-
-                End If
-                dr.Close()
-
-                conn.Close()
-            End Using
-            Return
-        End If
-
-
+            conn.Close()
+        End Using
     End Sub
 
     Protected Sub SaveFileFS10File(sender As Object, e As EventArgs)
@@ -704,78 +585,65 @@ Partial Public Class _Default
 
         Dim str_X1 As String
 
-        If (300 > 0) Then
-            Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
-                Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
-                conn.Open()
-                Dim dr As NpgsqlDataReader = cmd.ExecuteReader()
-                If dr.HasRows Then
-                    Do While dr.Read()
-                        Console.WriteLine(dr.GetBoolean(0))
-                        Dim flstr As Boolean = dr.GetBoolean(0)
-                    Loop
-                Else
-                    Console.WriteLine("No rows found.")
-                End If
-                dr.Close()
+        Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
+            Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
+            conn.Open()
+            Dim dr As NpgsqlDataReader = cmd.ExecuteReader()
+            If dr.HasRows Then
+                Do While dr.Read()
+                    Console.WriteLine(dr.GetBoolean(0))
+                Loop
+            Else
+                Console.WriteLine("No rows found.")
+            End If
+            dr.Close()
 
-                ' Same two-step flow as SaveFileFS9File: the name comes from ish and the bytes
-                ' from fileis, keyed on nomis.
-                cmd = New NpgsqlCommand("SELECT foto2 FROM ish where nomis = " & Str(Session("nini")) & ";", conn)
-                dr = cmd.ExecuteReader()
-                str_X1 = ""
-                If dr.HasRows Then
-                    Do While dr.Read()
-                        str_X1 = dr.GetString(0)
-                    Loop
-                Else
-                    Console.WriteLine("No records returned.")
-                End If
-                dr.Close()
+            ' Same two-step flow as SaveFileFS9File: the name comes from ish and the bytes
+            ' from fileis, keyed on nomis.
+            cmd = New NpgsqlCommand("SELECT foto2 FROM ish where nomis = " & Str(Session("nini")) & ";", conn)
+            dr = cmd.ExecuteReader()
+            str_X1 = ""
+            If dr.HasRows Then
+                Do While dr.Read()
+                    str_X1 = dr.GetString(0)
+                Loop
+            Else
+                Console.WriteLine("No records returned.")
+            End If
+            dr.Close()
 
-                cmd = New NpgsqlCommand("SELECT foto0 FROM fileis where nomis = " & Str(Session("nini")) & ";", conn)
-                dr = cmd.ExecuteReader()
+            cmd = New NpgsqlCommand("SELECT foto0 FROM fileis where nomis = " & Str(Session("nini")) & ";", conn)
+            dr = cmd.ExecuteReader()
 
-                If dr.HasRows Then
-                    Do While dr.Read()
+            If dr.HasRows Then
+                Do While dr.Read()
 
-                        If dr.IsDBNull(0) Then
-                            Console.WriteLine("{0} is unavailable.", str_X1)
-                        Else
+                    If dr.IsDBNull(0) Then
+                        Console.WriteLine("{0} is unavailable.", str_X1)
+                    Else
 
-                            Dim deec As Integer
-                            Dim deecrev As String
+                        Response.Clear()
+                        Response.Buffer = True
+                        Response.ContentType = "application/octet-stream"
+                        Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
+                        Response.Charset = ""
+                        Response.Cache.SetCacheability(HttpCacheability.NoCache)
 
+                        Response.BinaryWrite(dr.GetValue(0))
+                        Response.End()
 
-                            deec = InStrRev(Trim(str_X1), ".")
-                            deecrev = Right(Trim(str_X1), Len(Trim(str_X1)) - deec)
+                    End If
 
-                            Response.Clear()
-                            Response.Buffer = True
-                            Response.ContentType = "application/octet-stream"
-                            Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
-                            Response.Charset = ""
-                            Response.Cache.SetCacheability(HttpCacheability.NoCache)
+                Loop
+            Else
 
-                            Response.BinaryWrite(dr.GetValue(0))
-                            Response.End()
+                Console.WriteLine("No records returned.")
 
-                        End If
+            End If
+            dr.Close()
 
-                    Loop
-                Else
-
-                    Console.WriteLine("No records returned.")
-
-                End If
-                dr.Close()
-
-                conn.Close()
-            End Using
-            Return
-        End If
-
-
+            conn.Close()
+        End Using
     End Sub
 
     Protected Sub SaveFileFS11File(sender As Object, e As EventArgs)
@@ -783,78 +651,65 @@ Partial Public Class _Default
 
         Dim str_X1 As String
 
-        If (300 > 0) Then
-            Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
-                Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
-                conn.Open()
-                Dim dr As NpgsqlDataReader = cmd.ExecuteReader()
-                If dr.HasRows Then
-                    Do While dr.Read()
-                        Console.WriteLine(dr.GetBoolean(0))
-                        Dim flstr As Boolean = dr.GetBoolean(0)
-                    Loop
-                Else
-                    Console.WriteLine("No rows found.")
-                End If
-                dr.Close()
+        Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
+            Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
+            conn.Open()
+            Dim dr As NpgsqlDataReader = cmd.ExecuteReader()
+            If dr.HasRows Then
+                Do While dr.Read()
+                    Console.WriteLine(dr.GetBoolean(0))
+                Loop
+            Else
+                Console.WriteLine("No rows found.")
+            End If
+            dr.Close()
 
-                ' Same two-step flow as SaveFileFS9File: the name comes from vnu and the bytes
-                ' from filevnu, keyed on nomis.
-                cmd = New NpgsqlCommand("SELECT foto2 FROM vnu where nomis = " & Str(Session("nini")) & ";", conn)
-                dr = cmd.ExecuteReader()
-                str_X1 = ""
-                If dr.HasRows Then
-                    Do While dr.Read()
-                        str_X1 = dr.GetString(0)
-                    Loop
-                Else
-                    Console.WriteLine("No records returned.")
-                End If
-                dr.Close()
+            ' Same two-step flow as SaveFileFS9File: the name comes from vnu and the bytes
+            ' from filevnu, keyed on nomis.
+            cmd = New NpgsqlCommand("SELECT foto2 FROM vnu where nomis = " & Str(Session("nini")) & ";", conn)
+            dr = cmd.ExecuteReader()
+            str_X1 = ""
+            If dr.HasRows Then
+                Do While dr.Read()
+                    str_X1 = dr.GetString(0)
+                Loop
+            Else
+                Console.WriteLine("No records returned.")
+            End If
+            dr.Close()
 
-                cmd = New NpgsqlCommand("SELECT foto0 FROM filevnu where nomis = " & Str(Session("nini")) & ";", conn)
-                dr = cmd.ExecuteReader()
+            cmd = New NpgsqlCommand("SELECT foto0 FROM filevnu where nomis = " & Str(Session("nini")) & ";", conn)
+            dr = cmd.ExecuteReader()
 
-                If dr.HasRows Then
-                    Do While dr.Read()
+            If dr.HasRows Then
+                Do While dr.Read()
 
-                        If dr.IsDBNull(0) Then
-                            Console.WriteLine("{0} is unavailable.", str_X1)
-                        Else
+                    If dr.IsDBNull(0) Then
+                        Console.WriteLine("{0} is unavailable.", str_X1)
+                    Else
 
-                            Dim deec As Integer
-                            Dim deecrev As String
+                        Response.Clear()
+                        Response.Buffer = True
+                        Response.ContentType = "application/octet-stream"
+                        Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
+                        Response.Charset = ""
+                        Response.Cache.SetCacheability(HttpCacheability.NoCache)
 
+                        Response.BinaryWrite(dr.GetValue(0))
+                        Response.End()
 
-                            deec = InStrRev(Trim(str_X1), ".")
-                            deecrev = Right(Trim(str_X1), Len(Trim(str_X1)) - deec)
+                    End If
 
-                            Response.Clear()
-                            Response.Buffer = True
-                            Response.ContentType = "application/octet-stream"
-                            Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
-                            Response.Charset = ""
-                            Response.Cache.SetCacheability(HttpCacheability.NoCache)
+                Loop
+            Else
 
-                            Response.BinaryWrite(dr.GetValue(0))
-                            Response.End()
+                Console.WriteLine("No records returned.")
 
-                        End If
+            End If
+            dr.Close()
 
-                    Loop
-                Else
-
-                    Console.WriteLine("No records returned.")
-
-                End If
-                dr.Close()
-
-                conn.Close()
-            End Using
-            Return
-        End If
-
-
+            conn.Close()
+        End Using
     End Sub
     ''' <summary>
     ''' Runs for every row the grid binds, the header included. It greys out the selected record and
@@ -886,7 +741,6 @@ Partial Public Class _Default
 
 
             Dim nom1 As String = (e.Row.Cells(0).Text)
-            Dim dayst As String = Str(Day(DateTime.Now))
 
             ' The hover colour is set on the row while the selection colour is set on the cells,
             ' so cells already grey stay grey under the pointer.

@@ -18,7 +18,6 @@ Partial Class _Default
             'в функции GridView_RowDataBound. в id передаём значение первого поля (компании)
 
             Dim id As String = e.Row.Cells(0).Text
-            Dim denn As String = Str(DateAndTime.Day(System.DateTime.Now)) 'узнаем день месяца
 
             'Let when the user hovers the mouse over the row it becomes a "wheat" color
             e.Row.Attributes("onMouseOver") = "this.bgColor='wheat';"
@@ -49,7 +48,6 @@ Partial Class _Default
             'в функции GridView_RowDataBound. в id передаём значение первого поля (компании)
 
             Dim id As String = e.Row.Cells(0).Text
-            Dim denn As String = Str(DateAndTime.Day(System.DateTime.Now)) 'узнаем день месяца
 
             'Let when the user hovers the mouse over the row it becomes a "wheat" color
             e.Row.Attributes("onMouseOver") = "this.bgColor='wheat';"
@@ -74,7 +72,6 @@ Partial Class _Default
             'в функции GridView_RowDataBound. в id передаём значение первого поля (компании)
 
             Dim id As String = e.Row.Cells(0).Text
-            Dim denn As String = Str(DateAndTime.Day(System.DateTime.Now)) 'узнаем день месяца
 
             'Let when the user hovers the mouse over the row it becomes a "wheat" color
             e.Row.Attributes("onMouseOver") = "this.bgColor='wheat';"

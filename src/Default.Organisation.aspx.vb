@@ -22,8 +22,6 @@ Partial Public Class _Default
         Session("sese") = ""
         Session("dese") = 1
         Dim sasa As Decimal
-        Dim nameea As String
-        Dim iss As Boolean
         ' pooo keeps this placeholder when the user lookup returns no row, and the second query
         ' then searches for that literal text as a key.
         Dim pooo As String = "не задан"
@@ -79,7 +77,6 @@ Partial Public Class _Default
                     ' If no row matches, Session("aad") is not cleared and keeps its earlier
                     ' value.
                     Session("aad") = oDR.GetString(0)
-                    nameea = oDR.GetString(0)
                 End While
             Else
                 Console.WriteLine("No rows found.")
@@ -224,7 +221,6 @@ Partial Public Class _Default
         ' These values are written after the grids have bound. Session("orgaa") receives the same
         ' selected name that was used for the rekv lookup.
         Session("organ") = "Yes"
-        jurrooo = DropDownList2.SelectedValue
-        Session("orgaa") = jurrooo
+        Session("orgaa") = DropDownList2.SelectedValue
     End Sub
 End Class

@@ -8,7 +8,6 @@ Partial Public Class _Default
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
-        Dim namnam As String
         Dim serch As String
         Dim filter As String
         Dim org As String
@@ -101,9 +100,6 @@ Partial Public Class _Default
                     Dim cmd1 = New NpgsqlCommand("SELECT nono, naim, vib, nn FROM usebases WHERE " _
                                             + "vib=TRUE and nono=" + Trim(Str(superuni)), con1)
                     con1.Open()
-                    Dim nnachl As Decimal
-                    Dim nnn As String
-                    nnachl = Decimal.Zero
                     'Устанавливаем соединение с БД.
                     Dim reader1 As NpgsqlDataReader = cmd1.ExecuteReader()
 
@@ -113,8 +109,6 @@ Partial Public Class _Default
                         'Нами будет обработан каждый элемент в строке
                         While reader1.Read
                             Console.WriteLine(reader1.GetDecimal(0) & vbTab & reader1.GetString(1) & vbTab & reader1.GetBoolean(2) & vbTab & reader1.GetDecimal(3))
-                            namnam = reader1.GetString(1)
-                            nnn = reader1.GetDecimal(3)
                             ' Session("baas") takes the usebases nn here. The rekv reads below
                             ' overwrite it whenever they find a row.
                             sped = reader1.GetDecimal(3)
@@ -146,7 +140,6 @@ Partial Public Class _Default
                         ' Session("aad") is the second name the checks and list queries below
                         ' accept in pop1 to pop5.
                         Session("aad") = Trim(reader.GetString(0))
-                        namnam = reader.GetString(0)
 
                     End While
                 Else
@@ -295,20 +288,14 @@ Partial Public Class _Default
                                 If IsPostBack = False Then
                                     If Len(Trim(reader.GetString(7))) > 1 Then
 
-                                        Dim naimre As String
-                                        naimre = reader.GetString(7)
-
-                                        Dim naimre0 As String
-                                        naimre0 = CStr(reader.GetDecimal(0))
-                                        DropDownList2.SelectedValue = naimre
+                                        DropDownList2.SelectedValue = reader.GetString(7)
                                         ' Setting Session("babba") to 1 stops this scan for the
                                         ' rest of the session.
                                         Session("babba") = 1
                                         ' Session("orgaa") is read back as org1 on later requests,
                                         ' both to preselect DropDownList2 and for the rekv lookup
                                         ' by naim.
-                                        jurrooo = reader.GetString(7)
-                                        Session("orgaa") = jurrooo
+                                        Session("orgaa") = reader.GetString(7)
 
                                     End If
                                 End If

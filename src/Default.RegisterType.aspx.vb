@@ -51,7 +51,6 @@ Partial Class _Default
         Panel5.Visible = False
         Panel6.Visible = False
 
-        Dim porok1 As String
         Dim bas As Decimal
 
 
@@ -119,7 +118,6 @@ Partial Class _Default
                     Console.WriteLine(dr.GetString(0) & vbTab &
                                     dr.GetString(1))
                     Session("aad") = dr.GetString(0)
-                    porok1 = dr.GetString(0)
 
                 End While
 

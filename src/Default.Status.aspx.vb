@@ -23,7 +23,6 @@ Partial Public Class _Default
         Dim df As Boolean = True
         ' Default organisation number, used when rekv has no row for the DropDownList2 value.
         Dim org As Decimal = 1
-        Dim org1 As String
 
         ' baas is 1 unless rekv has a row for the organisation picked in DropDownList2. If it has
         ' several, the last one read wins.
@@ -80,12 +79,11 @@ Partial Public Class _Default
                 Do While readera.Read()
                     Console.WriteLine(readera.GetString(0) + vbTab + readera.GetString(1))
                     Session("aad") = readera.GetString(0)
-                    org1 = readera.GetString(0)
                 Loop
             Else
                 Console.WriteLine("No rows found.")
             End If
-            ' aad and org1 hold the last text read. They are untouched when no row matches.
+            ' aad holds the last text read. It is untouched when no row matches.
             readera.Close()
 
             ' nn is read as decimal to match the Decimal default held in org.

@@ -1168,13 +1168,6 @@ Partial Public Class _Default
     Protected WithEvents Panel2 As Global.System.Web.UI.WebControls.Panel
 
     ''' <summary>
-    ''' A new _Default object is created for each request, including every postback. This field
-    ''' therefore starts as Nothing each time and carries nothing over from the previous round trip.
-    ''' A value that must survive postbacks has to be kept in ViewState or Session; the class
-    ''' implements IRequiresSessionState, so Session is available to it.
-    ''' </summary>
-    Dim jurrooo As String
-    ''' <summary>
     ''' Like every field here, this starts as False at the start of each request, whatever it held
     ''' when the last response was sent. Code that reads it before setting it on the current request
     ''' always sees False.
