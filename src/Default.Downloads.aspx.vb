@@ -737,10 +737,10 @@ Partial Public Class _Default
 
         ' Only data rows get the hover and click handlers, so the header and footer do not
         ' navigate.
-        If e.Row.RowType.ToString() = "DataRow" Then
+        If e.Row.RowType = System.Web.UI.WebControls.DataControlRowType.DataRow Then
 
 
-            Dim nom1 As String = (e.Row.Cells(0).Text)
+            Dim nom1 As String = e.Row.Cells(0).Text
 
             ' The hover colour is set on the row while the selection colour is set on the cells,
             ' so cells already grey stay grey under the pointer.

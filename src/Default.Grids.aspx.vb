@@ -11,9 +11,8 @@ Partial Class _Default
 
     Protected Sub GridView_RowDataBoundF(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewRowEventArgs)
 
-        ' Only data rows get the script handlers; header, footer and pager rows are skipped by
-        ' comparing the row type's name.
-        If e.Row.RowType.ToString() = "DataRow" Then
+        ' Only data rows get the script handlers; header, footer and pager rows are skipped.
+        If e.Row.RowType = System.Web.UI.WebControls.DataControlRowType.DataRow Then
             'Создаем в строке GridView динамический id для строки вызывая Java 
             'в функции GridView_RowDataBound. в id передаём значение первого поля (компании)
 
@@ -43,7 +42,7 @@ Partial Class _Default
     ''' </summary>
     Protected Sub GridView_RowDataBoundP(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewRowEventArgs)
 
-        If e.Row.RowType.ToString() = "DataRow" Then
+        If e.Row.RowType = System.Web.UI.WebControls.DataControlRowType.DataRow Then
             'Создаем в строке GridView динамический id для строки вызывая Java 
             'в функции GridView_RowDataBound. в id передаём значение первого поля (компании)
 
@@ -67,7 +66,7 @@ Partial Class _Default
     ''' </summary>
     Protected Sub GridView_RowDataBoundG(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewRowEventArgs)
 
-        If e.Row.RowType.ToString() = "DataRow" Then
+        If e.Row.RowType = System.Web.UI.WebControls.DataControlRowType.DataRow Then
             'Создаем в строке GridView динамический id для строки вызывая Java 
             'в функции GridView_RowDataBound. в id передаём значение первого поля (компании)
 

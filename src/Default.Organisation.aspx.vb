@@ -20,7 +20,7 @@ Partial Public Class _Default
         Session("pepe") = 0
         Session("serr") = ""
         Session("sese") = ""
-        Session("dese") = 1
+        Session("dese") = SortDirection.Descending
         Dim sasa As Decimal
         ' pooo keeps this placeholder when the user lookup returns no row, and the second query
         ' then searches for that literal text as a key.

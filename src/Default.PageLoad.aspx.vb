@@ -128,7 +128,7 @@ Partial Public Class _Default
                 ' Session("aad") comes from a login9 row whose key is the user's org and whose
                 ' parent is '0_'. Without such a row, Session("aad") keeps whatever value it had
                 ' before.
-                cmd.Parameters.AddWithValue("@org", Convert.ToString(org))
+                cmd.Parameters.AddWithValue("@org", org)
                 reader = cmd.ExecuteReader()
 
                 'Если есть строки
@@ -380,7 +380,7 @@ Partial Public Class _Default
 
             Dim aa As String
             Dim poss As Integer
-            aa = Request.Url.AbsoluteUri.ToString
+            aa = Request.Url.AbsoluteUri
             poss = InStrRev(aa, "=")
 
             Dim bb As String
@@ -569,7 +569,7 @@ Partial Public Class _Default
                 ' what the session already holds. A URL with a query string takes the Else branch.
                 ' That branch stores the requested number in the session and redirects to the bare
                 ' page, so the detail panel and file buttons are drawn only on the second request.
-                If Right(Request.Url.AbsoluteUri.ToString, 4) = "aspx" Then
+                If Right(Request.Url.AbsoluteUri, 4) = "aspx" Then
                     If Session("nini") > 0 Then
                         ' Panel3 holds the list and Panel4 the incoming detail. Each branch makes
                         ' exactly one of Panel3 to Panel6 visible.
@@ -1042,7 +1042,7 @@ Partial Public Class _Default
                     Button6.Visible = False
                 End If
 
-                If Right(Request.Url.AbsoluteUri.ToString, 4) = "aspx" Then
+                If Right(Request.Url.AbsoluteUri, 4) = "aspx" Then
                     If Session("nini") > 0 Then
                         Panel3.Visible = False
                         Panel4.Visible = False
@@ -1470,7 +1470,7 @@ Partial Public Class _Default
                     Button7.Visible = False
                 End If
 
-                If Right(Request.Url.AbsoluteUri.ToString, 4) = "aspx" Then
+                If Right(Request.Url.AbsoluteUri, 4) = "aspx" Then
 
 
                     If Session("nini") > 0 Then
@@ -1829,7 +1829,7 @@ Partial Public Class _Default
             ' clears Session("nini") and, unless it is already at the bare page, redirects there.
             If DropDownList1.SelectedValue = "" Then
                 Session("nini") = 0
-                If Right(Request.Url.AbsoluteUri.ToString, 4) <> "aspx" Then
+                If Right(Request.Url.AbsoluteUri, 4) <> "aspx" Then
                     Response.Redirect("Default.aspx")
                 End If
             End If

@@ -42,7 +42,7 @@ Partial Class _Default
         End If
 
         Session("sese") = ""
-        Session("dese") = 1
+        Session("dese") = SortDirection.Descending
         Session("serr") = ""
 
         ' Every change of register type shows Panel3 and hides Panels 4 to 6.

@@ -236,7 +236,7 @@ Partial Public Class _Default
 
         ' The filter is saved only after binding, so a failing query leaves the earlier saved
         ' filter in place.
-        Session("filter") = CType(DropDownList3.SelectedValue, String)
+        Session("filter") = DropDownList3.SelectedValue
 
     End Sub
 End Class
