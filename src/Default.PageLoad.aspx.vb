@@ -20,16 +20,16 @@ Partial Public Class _Default
         Dim pos1 As String = ""
         Dim pos2 As String = ""
         Dim pos3 As String = ""
-        Dim sped As Decimal
+        Dim orgNumber As Decimal
         pos1 = ""
         pos2 = ""
         pos3 = ""
         org = "не задан"
-        ' With vivivi True the per-user filters stay on. IspolYes True selects the wider of the
+        ' With viv True the per-user filters stay on. IspolYes True selects the wider of the
         ' two per-user levels. A user without a login9 row therefore gets a per-user list.
-        vivivi = True
+        viv = True
         IspolYes = True
-        sped = 1
+        orgNumber = 1
         Dim vi As New Decimal
         vi = Decimal.Zero
         pol = False
@@ -38,7 +38,7 @@ Partial Public Class _Default
         vers.Text = "Регистрация документов организации 4.6 версия PostgreSQL (Web клиент)"
         ' Session("baas") starts at 1. The usebases and rekv reads below overwrite it when they
         ' find rows.
-        Session("baas") = sped
+        Session("baas") = orgNumber
 
         ' Only Session("identy") equal to "Yes" opens the signed-in view. An unset value takes the
         ' Else branch.
@@ -55,8 +55,8 @@ Partial Public Class _Default
             Using con As New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
                 'Определяем запрос
                 Dim cmd = New NpgsqlCommand("SELECT parent, viv, usv, ispolyes, nono FROM login9 where text = @usverr;", con)
-                ' The user's login9 row supplies org (parent), vivivi, vi, IspolYes and superuni.
-                ' Without a row these keep their defaults: vivivi and IspolYes True, vi 0 and org
+                ' The user's login9 row supplies org (parent), viv, vi, IspolYes and superuni.
+                ' Without a row these keep their defaults: viv and IspolYes True, vi 0 and org
                 ' "не задан". With several rows, the last one read wins.
                 cmd.Parameters.AddWithValue("@usverr", Convert.ToString(Session("usverr")))
                 con.Open()
@@ -74,7 +74,7 @@ Partial Public Class _Default
                         Console.WriteLine(reader.GetString(0) & vbTab & reader.GetBoolean(1) & vbTab & reader.GetDecimal(2) & vbTab & reader.GetBoolean(3) & vbTab & reader.GetDecimal(4))
                         Session("aab") = reader.GetString(0)
                         org = reader.GetString(0)
-                        vivivi = reader.GetBoolean(1)
+                        viv = reader.GetBoolean(1)
                         vi = reader.GetDecimal(2)
                         IspolYes = reader.GetBoolean(3)
                         superuni = reader.GetDecimal(4)
@@ -111,8 +111,8 @@ Partial Public Class _Default
                             Console.WriteLine(reader1.GetDecimal(0) & vbTab & reader1.GetString(1) & vbTab & reader1.GetBoolean(2) & vbTab & reader1.GetDecimal(3))
                             ' Session("baas") takes the usebases nn here. The rekv reads below
                             ' overwrite it whenever they find a row.
-                            sped = reader1.GetDecimal(3)
-                            Session("baas") = sped
+                            orgNumber = reader1.GetDecimal(3)
+                            Session("baas") = orgNumber
 
 
                         End While
@@ -282,8 +282,8 @@ Partial Public Class _Default
                             'Нами будет обработан каждый элемент в строке
                             While reader.Read
                                 Console.WriteLine(reader.GetDecimal(0) & vbTab & reader.GetString(1) & vbTab & reader.GetString(2) & vbTab & reader.GetString(3) & vbTab & reader.GetString(4) & vbTab & reader.GetString(5) & vbTab & reader.GetString(6) & vbTab & reader.GetString(7))
-                                sped = reader.GetDecimal(0)
-                                Session("baas") = sped
+                                orgNumber = reader.GetDecimal(0)
+                                Session("baas") = orgNumber
 
                                 If IsPostBack = False Then
                                     If Len(Trim(reader.GetString(7))) > 1 Then
@@ -304,7 +304,7 @@ Partial Public Class _Default
                             End While
                         Else
                             ' With an empty rekv table, Session("baas") becomes 0.
-                            sped = Decimal.Zero
+                            orgNumber = Decimal.Zero
                             Session("baas") = 0
                         End If
                         reader.Close()
@@ -325,7 +325,7 @@ Partial Public Class _Default
                     While reader.Read
                         Console.WriteLine(reader.GetDecimal(0) & vbTab & reader.GetString(1) & vbTab & reader.GetString(2) & vbTab & reader.GetString(3) & vbTab & reader.GetString(4) & vbTab & reader.GetString(5) & vbTab & reader.GetString(6))
                         Session("baas") = reader.GetDecimal(0)
-                        sped = reader.GetDecimal(0)
+                        orgNumber = reader.GetDecimal(0)
                         nn = reader.GetString(1)
                         nn1 = reader.GetString(2)
                         nn2 = reader.GetString(3)
@@ -357,7 +357,7 @@ Partial Public Class _Default
                     While reader.Read
                         Console.WriteLine(reader.GetDecimal(0) & vbTab & reader.GetString(1) & vbTab & reader.GetString(2) & vbTab & reader.GetString(3) & vbTab & reader.GetString(4) & vbTab & reader.GetString(5) & vbTab & reader.GetString(6))
                         Session("baas") = reader.GetDecimal(0)
-                        sped = reader.GetDecimal(0)
+                        orgNumber = reader.GetDecimal(0)
                         nn = reader.GetString(1)
                         nn1 = reader.GetString(2)
                         nn2 = reader.GetString(3)
@@ -687,10 +687,10 @@ Partial Public Class _Default
                     Session("nfnfp") = 0
                     Session("nfnfg") = 0
 
-                    ' When vivivi is False, the number from the URL is stored without comparing
+                    ' When viv is False, the number from the URL is stored without comparing
                     ' the document's people to this user. The list queries for this level likewise
                     ' filter only by org.
-                    If vivivi = False Then
+                    If viv = False Then
 
                         If cc = "id=" Then
                             Session("nini") = CInt(bb)
@@ -1170,7 +1170,7 @@ Partial Public Class _Default
 
                     ' Same store-and-redirect rule as for incoming documents, without the "ip="
                     ' key.
-                    If vivivi = False Then
+                    If viv = False Then
 
                         If cc = "id=" Then
                             Session("nini") = CInt(bb)
@@ -1570,7 +1570,7 @@ Partial Public Class _Default
                     Session("nfnfp") = 0
                     Session("nfnfg") = 0
 
-                    If vivivi = False Then
+                    If viv = False Then
 
                         If cc = "id=" Then
                             Session("nini") = CInt(bb)
@@ -1853,12 +1853,12 @@ Partial Public Class _Default
                 ' SelectCommand.
                 If DropDownList3.SelectedValue = "Все" Then
                     ' The same three visibility levels repeat for every status and for search.
-                    ' With vivivi False, every row with org = @bassa is listed. With IspolYes
+                    ' With viv False, every row with org = @bassa is listed. With IspolYes
                     ' False, only rows whose pop1 to pop5 equal @uusa or @adda are listed.
                     ' Otherwise the executor columns are added: for vx the otvall lists, Pol and
                     ' Dop6; for ish Otprav and Ispol; for vnu the otvall lists, poluch, Otprav and
                     ' Ispol.
-                    If vivivi = False Then
+                    If viv = False Then
                         ' Every list query adds derived columns. datt and dkk (dsk for ish and
                         ' vnu) turn DD.MM.YYYY text into dates. An empty string becomes the fixed
                         ' early date in the query, so to_date never receives '' and undated rows
@@ -1892,7 +1892,7 @@ Partial Public Class _Default
                 ' "Не исполненные" means an empty completion column: dsnk0 for vx, datisp0 for ish
                 ' and vnu.
                 If DropDownList3.SelectedValue = "Не исполненные" Then
-                    If vivivi = False Then
+                    If viv = False Then
                         SqlDataSource1.SelectCommand = "SELECT *, (CASE WHEN  datt0='' THEN to_date('01.01.1900', 'DD.MM.YYYY') ELSE to_date(datt0, 'DD.MM.YYYY') END) AS datt, (CASE WHEN  dkk0='' THEN to_date('01.01.1900', 'DD.MM.YYYY') ELSE to_date(dkk0, 'DD.MM.YYYY') END) AS dkk, (CASE WHEN  ( position('1' in nmestonah )>0 or position('2' in nmestonah )>0 or position('3' in nmestonah )>0 or position('4' in nmestonah )>0 or position('5' in nmestonah )>0 or position('6' in nmestonah )>0 or position('7' in nmestonah )>0 or position('8' in nmestonah )>0 or position('9' in nmestonah )>0 or position('0' in nmestonah )>0 ) THEN to_number(nmestonah, '9999999999') ELSE to_number('0', '9999999999') END) AS nmm FROM vx WHERE dsnk0='' and org= @bassa ORDER BY nom DESC"
                         SqlDataSource2.SelectCommand = "SELECT *, (CASE WHEN  datt0='' THEN to_date('01.01.1900', 'DD.MM.YYYY') ELSE to_date(datt0, 'DD.MM.YYYY') END) AS datt, (CASE WHEN  dsk0='' THEN to_date('01.01.1900', 'DD.MM.YYYY') ELSE to_date(dsk0, 'DD.MM.YYYY') END) AS dsk, (CASE WHEN  ( position('1' in nmestonah )>0 or position('2' in nmestonah )>0 or position('3' in nmestonah )>0 or position('4' in nmestonah )>0 or position('5' in nmestonah )>0 or position('6' in nmestonah )>0 or position('7' in nmestonah )>0 or position('8' in nmestonah )>0 or position('9' in nmestonah )>0 or position('0' in nmestonah )>0 ) THEN to_number(nmestonah, '9999999999') ELSE to_number('0', '9999999999') END) AS nmm FROM ish WHERE datisp0='' and org= @bassa ORDER BY nomis DESC"
                         SqlDataSource3.SelectCommand = "SELECT *, (CASE WHEN  datt0='' THEN to_date('01.01.1900', 'DD.MM.YYYY') ELSE to_date(datt0, 'DD.MM.YYYY') END) AS datt, (CASE WHEN  dsk0='' THEN to_date('01.01.1900', 'DD.MM.YYYY') ELSE to_date(dsk0, 'DD.MM.YYYY') END) AS dsk, (CASE WHEN  ( position('1' in nmestonah )>0 or position('2' in nmestonah )>0 or position('3' in nmestonah )>0 or position('4' in nmestonah )>0 or position('5' in nmestonah )>0 or position('6' in nmestonah )>0 or position('7' in nmestonah )>0 or position('8' in nmestonah )>0 or position('9' in nmestonah )>0 or position('0' in nmestonah )>0 ) THEN to_number(nmestonah, '9999999999') ELSE to_number('0', '9999999999') END) AS nmm FROM vnu WHERE datisp0='' and org= @bassa ORDER BY nomis DESC"
@@ -1909,7 +1909,7 @@ Partial Public Class _Default
                 End If
                 ' "На контроле" tests the boolean ktr on vx and kon on ish and vnu.
                 If DropDownList3.SelectedValue = "На контроле" Then
-                    If vivivi = False Then
+                    If viv = False Then
                         SqlDataSource1.SelectCommand = "SELECT *, (CASE WHEN  datt0='' THEN to_date('01.01.1900', 'DD.MM.YYYY') ELSE to_date(datt0, 'DD.MM.YYYY') END) AS datt, (CASE WHEN  dkk0='' THEN to_date('01.01.1900', 'DD.MM.YYYY') ELSE to_date(dkk0, 'DD.MM.YYYY') END) AS dkk, (CASE WHEN  ( position('1' in nmestonah )>0 or position('2' in nmestonah )>0 or position('3' in nmestonah )>0 or position('4' in nmestonah )>0 or position('5' in nmestonah )>0 or position('6' in nmestonah )>0 or position('7' in nmestonah )>0 or position('8' in nmestonah )>0 or position('9' in nmestonah )>0 or position('0' in nmestonah )>0 ) THEN to_number(nmestonah, '9999999999') ELSE to_number('0', '9999999999') END) AS nmm FROM vx WHERE ktr=TRUE and org= @bassa ORDER BY nom DESC"
                         SqlDataSource2.SelectCommand = "SELECT *, (CASE WHEN  datt0='' THEN to_date('01.01.1900', 'DD.MM.YYYY') ELSE to_date(datt0, 'DD.MM.YYYY') END) AS datt, (CASE WHEN  dsk0='' THEN to_date('01.01.1900', 'DD.MM.YYYY') ELSE to_date(dsk0, 'DD.MM.YYYY') END) AS dsk, (CASE WHEN  ( position('1' in nmestonah )>0 or position('2' in nmestonah )>0 or position('3' in nmestonah )>0 or position('4' in nmestonah )>0 or position('5' in nmestonah )>0 or position('6' in nmestonah )>0 or position('7' in nmestonah )>0 or position('8' in nmestonah )>0 or position('9' in nmestonah )>0 or position('0' in nmestonah )>0 ) THEN to_number(nmestonah, '9999999999') ELSE to_number('0', '9999999999') END) AS nmm FROM ish WHERE kon=TRUE and org= @bassa ORDER BY nomis DESC"
                         SqlDataSource3.SelectCommand = "SELECT *, (CASE WHEN  datt0='' THEN to_date('01.01.1900', 'DD.MM.YYYY') ELSE to_date(datt0, 'DD.MM.YYYY') END) AS datt, (CASE WHEN  dsk0='' THEN to_date('01.01.1900', 'DD.MM.YYYY') ELSE to_date(dsk0, 'DD.MM.YYYY') END) AS dsk, (CASE WHEN  ( position('1' in nmestonah )>0 or position('2' in nmestonah )>0 or position('3' in nmestonah )>0 or position('4' in nmestonah )>0 or position('5' in nmestonah )>0 or position('6' in nmestonah )>0 or position('7' in nmestonah )>0 or position('8' in nmestonah )>0 or position('9' in nmestonah )>0 or position('0' in nmestonah )>0 ) THEN to_number(nmestonah, '9999999999') ELSE to_number('0', '9999999999') END) AS nmm FROM vnu WHERE kon=TRUE and org= @bassa ORDER BY nomis DESC"
@@ -1926,7 +1926,7 @@ Partial Public Class _Default
                 ' "Исполненные" is the complement of "Не исполненные": dsnk0 or datisp0 is not
                 ' empty.
                 If DropDownList3.SelectedValue = "Исполненные" Then
-                    If vivivi = False Then
+                    If viv = False Then
                         SqlDataSource1.SelectCommand = "SELECT *, (CASE WHEN  datt0='' THEN to_date('01.01.1900', 'DD.MM.YYYY') ELSE to_date(datt0, 'DD.MM.YYYY') END) AS datt, (CASE WHEN  dkk0='' THEN to_date('01.01.1900', 'DD.MM.YYYY') ELSE to_date(dkk0, 'DD.MM.YYYY') END) AS dkk, (CASE WHEN  ( position('1' in nmestonah )>0 or position('2' in nmestonah )>0 or position('3' in nmestonah )>0 or position('4' in nmestonah )>0 or position('5' in nmestonah )>0 or position('6' in nmestonah )>0 or position('7' in nmestonah )>0 or position('8' in nmestonah )>0 or position('9' in nmestonah )>0 or position('0' in nmestonah )>0 ) THEN to_number(nmestonah, '9999999999') ELSE to_number('0', '9999999999') END) AS nmm FROM vx WHERE dsnk0<>'' and org= @bassa ORDER BY nom DESC"
                         SqlDataSource2.SelectCommand = "SELECT *, (CASE WHEN  datt0='' THEN to_date('01.01.1900', 'DD.MM.YYYY') ELSE to_date(datt0, 'DD.MM.YYYY') END) AS datt, (CASE WHEN  dsk0='' THEN to_date('01.01.1900', 'DD.MM.YYYY') ELSE to_date(dsk0, 'DD.MM.YYYY') END) AS dsk, (CASE WHEN  ( position('1' in nmestonah )>0 or position('2' in nmestonah )>0 or position('3' in nmestonah )>0 or position('4' in nmestonah )>0 or position('5' in nmestonah )>0 or position('6' in nmestonah )>0 or position('7' in nmestonah )>0 or position('8' in nmestonah )>0 or position('9' in nmestonah )>0 or position('0' in nmestonah )>0 ) THEN to_number(nmestonah, '9999999999') ELSE to_number('0', '9999999999') END) AS nmm FROM ish WHERE datisp0<>'' and org= @bassa ORDER BY nomis DESC"
                         SqlDataSource3.SelectCommand = "SELECT *, (CASE WHEN  datt0='' THEN to_date('01.01.1900', 'DD.MM.YYYY') ELSE to_date(datt0, 'DD.MM.YYYY') END) AS datt, (CASE WHEN  dsk0='' THEN to_date('01.01.1900', 'DD.MM.YYYY') ELSE to_date(dsk0, 'DD.MM.YYYY') END) AS dsk, (CASE WHEN  ( position('1' in nmestonah )>0 or position('2' in nmestonah )>0 or position('3' in nmestonah )>0 or position('4' in nmestonah )>0 or position('5' in nmestonah )>0 or position('6' in nmestonah )>0 or position('7' in nmestonah )>0 or position('8' in nmestonah )>0 or position('9' in nmestonah )>0 or position('0' in nmestonah )>0 ) THEN to_number(nmestonah, '9999999999') ELSE to_number('0', '9999999999') END) AS nmm FROM vnu WHERE datisp0<>'' and org= @bassa ORDER BY nomis DESC"
@@ -1944,7 +1944,7 @@ Partial Public Class _Default
                 ' The search matches @serch as a case-sensitive substring in any of the listed
                 ' columns. Each table searches its own column set, and the chosen visibility level
                 ' is combined with it by AND.
-                If vivivi = False Then
+                If viv = False Then
 
                     SqlDataSource1.SelectCommand = "SELECT *, (CASE WHEN  datt0='' THEN to_date('01.01.1900', 'DD.MM.YYYY') ELSE to_date(datt0, 'DD.MM.YYYY') END) AS datt, (CASE WHEN  dkk0='' THEN to_date('01.01.1900', 'DD.MM.YYYY') ELSE to_date(dkk0, 'DD.MM.YYYY') END) AS dkk, (CASE WHEN  ( position('1' in nmestonah )>0 or position('2' in nmestonah )>0 or position('3' in nmestonah )>0 or position('4' in nmestonah )>0 or position('5' in nmestonah )>0 or position('6' in nmestonah )>0 or position('7' in nmestonah )>0 or position('8' in nmestonah )>0 or position('9' in nmestonah )>0 or position('0' in nmestonah )>0 ) THEN to_number(nmestonah, '9999999999') ELSE to_number('0', '9999999999') END) AS nmm FROM vx WHERE org= @bassa and (position(@serch in nmestonah)>0 or position(@serch in datt0)>0 or position(@serch in nosit)>0 or position(@serch in tip)>0 or position(@serch in otpr)>0 or position(@serch in datish0)>0 or position(@serch in pol)>0 or position(@serch in tema)>0 or position(@serch in dresol0)>0 or position(@serch in nashin)>0 or position(@serch in nashdat0)>0 or position(@serch in dsnk0)>0 or position(@serch in mestonah)>0 or position(@serch in dop1)>0 or position(@serch in dop2)>0 or position(@serch in dop3)>0 or position(@serch in dop4)>0 or position(@serch in dop5)>0 or position(@serch in dop6)>0 or position(@serch in dkk0)>0 or position(@serch in otmet)>0) ORDER BY nom DESC"
                     SqlDataSource2.SelectCommand = "SELECT *, (CASE WHEN  datt0='' THEN to_date('01.01.1900', 'DD.MM.YYYY') ELSE to_date(datt0, 'DD.MM.YYYY') END) AS datt, (CASE WHEN  dsk0='' THEN to_date('01.01.1900', 'DD.MM.YYYY') ELSE to_date(dsk0, 'DD.MM.YYYY') END) AS dsk, (CASE WHEN  ( position('1' in nmestonah )>0 or position('2' in nmestonah )>0 or position('3' in nmestonah )>0 or position('4' in nmestonah )>0 or position('5' in nmestonah )>0 or position('6' in nmestonah )>0 or position('7' in nmestonah )>0 or position('8' in nmestonah )>0 or position('9' in nmestonah )>0 or position('0' in nmestonah )>0 ) THEN to_number(nmestonah, '9999999999') ELSE to_number('0', '9999999999') END) AS nmm FROM ish WHERE org= @bassa and (position(@serch in nmestonah)>0 or position(@serch in blank)>0 or position(@serch in datt0)>0 or position(@serch in nosit)>0 or position(@serch in tip)>0 or position(@serch in otprav)>0 or position(@serch in vxnom)>0 or position(@serch in pol)>0 or position(@serch in tema)>0 or position(@serch in ispol)>0 or position(@serch in dvxo0)>0 or position(@serch in datisp0)>0 or position(@serch in namdok)>0 or position(@serch in mestonah)>0 or position(@serch in dop1)>0 or position(@serch in dop2)>0 or position(@serch in dop3)>0 or position(@serch in dop4)>0 or position(@serch in dop5)>0 or position(@serch in dop6)>0 or position(@serch in dsk0)>0 or position(@serch in nvxpol)>0 or position(@serch in dpol0)>0 or position(@serch in doppol1)>0 or position(@serch in doppol2)>0 or position(@serch in doppol3)>0 or position(@serch in doppol4)>0) ORDER BY nomis DESC"

@@ -1172,7 +1172,7 @@ Partial Public Class _Default
     ''' when the last response was sent. Code that reads it before setting it on the current request
     ''' always sees False.
     ''' </summary>
-    Dim vivivi As Boolean
+    Dim viv As Boolean
     ''' <summary>
     ''' This also starts as False on every request and is not kept between postbacks. Any value it
     ''' must carry across round trips has to be stored again in ViewState or Session and read back
