@@ -8,15 +8,15 @@ Partial Public Class _Default
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
-        Dim serch As String
-        Dim filter As String
+        Dim savedStatus As String
+        Dim savedType As String
         Dim org As String
         Dim pol As Boolean
         Dim isp As Boolean
         Dim vnutr As Boolean
-        Dim nn As String = ""
-        Dim nn1 As String = ""
-        Dim nn2 As String = ""
+        Dim pre1 As String = ""
+        Dim pre2 As String = ""
+        Dim pre3 As String = ""
         Dim pos1 As String = ""
         Dim pos2 As String = ""
         Dim pos3 As String = ""
@@ -30,8 +30,8 @@ Partial Public Class _Default
         viv = True
         IspolYes = True
         orgNumber = 1
-        Dim vi As New Decimal
-        vi = Decimal.Zero
+        Dim usv As New Decimal
+        usv = Decimal.Zero
         pol = False
         isp = False
         vnutr = False
@@ -55,8 +55,8 @@ Partial Public Class _Default
             Using con As New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
                 'Определяем запрос
                 Dim cmd = New NpgsqlCommand("SELECT parent, viv, usv, ispolyes, nono FROM login9 where text = @usverr;", con)
-                ' The user's login9 row supplies org (parent), viv, vi, IspolYes and superuni.
-                ' Without a row these keep their defaults: viv and IspolYes True, vi 0 and org
+                ' The user's login9 row supplies org (parent), viv, usv, IspolYes and nono.
+                ' Without a row these keep their defaults: viv and IspolYes True, usv 0 and org
                 ' "не задан". With several rows, the last one read wins.
                 cmd.Parameters.AddWithValue("@usverr", Convert.ToString(Session("usverr")))
                 con.Open()
@@ -75,9 +75,9 @@ Partial Public Class _Default
                         Session("aab") = reader.GetString(0)
                         org = reader.GetString(0)
                         viv = reader.GetBoolean(1)
-                        vi = reader.GetDecimal(2)
+                        usv = reader.GetDecimal(2)
                         IspolYes = reader.GetBoolean(3)
-                        superuni = reader.GetDecimal(4)
+                        nono = reader.GetDecimal(4)
 
                         ' Both rights flags are also kept in the session as "vivas" and
                         ' "vivasisp".
@@ -98,7 +98,7 @@ Partial Public Class _Default
                 Using con1 As New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
                     'Определяем запрос
                     Dim cmd1 = New NpgsqlCommand("SELECT nono, naim, vib, nn FROM usebases WHERE " _
-                                            + "vib=TRUE and nono=" + Trim(Str(superuni)), con1)
+                                            + "vib=TRUE and nono=" + Trim(Str(nono)), con1)
                     con1.Open()
                     'Устанавливаем соединение с БД.
                     Dim reader1 As NpgsqlDataReader = cmd1.ExecuteReader()
@@ -151,8 +151,8 @@ Partial Public Class _Default
                 reader.Close()
 
                 ' Проверка на входящею корреспонденцию
-                cmd = New NpgsqlCommand("SELECT text, kl FROM login10 where usv = " + Str(vi) + " and text='Входящая корреспонденция' ;", con)
-                ' Each right is read from login10 by the user's vi and an exact section text. A
+                cmd = New NpgsqlCommand("SELECT text, kl FROM login10 where usv = " + Str(usv) + " and text='Входящая корреспонденция' ;", con)
+                ' Each right is read from login10 by the user's usv and an exact section text. A
                 ' missing row leaves its flag False, and that document type is then removed from
                 ' DropDownList1.
                 reader = cmd.ExecuteReader()
@@ -175,7 +175,7 @@ Partial Public Class _Default
                 reader.Close()
 
                 ' Проверка на Исходящею корреспонденцию
-                cmd = New NpgsqlCommand("SELECT text, kl FROM login10 where usv = " + Str(vi) + " and text='Исходящая корреспонденция' ;", con)
+                cmd = New NpgsqlCommand("SELECT text, kl FROM login10 where usv = " + Str(usv) + " and text='Исходящая корреспонденция' ;", con)
                 reader = cmd.ExecuteReader()
 
                 'Если есть строки
@@ -196,7 +196,7 @@ Partial Public Class _Default
                 reader.Close()
 
                 ' Проверка на Внутренние документы
-                cmd = New NpgsqlCommand("SELECT text, kl FROM login10 where usv = " + Str(vi) + " and text='Внутренние документы' ;", con)
+                cmd = New NpgsqlCommand("SELECT text, kl FROM login10 where usv = " + Str(usv) + " and text='Внутренние документы' ;", con)
                 reader = cmd.ExecuteReader()
 
                 'Если есть строки
@@ -231,17 +231,17 @@ Partial Public Class _Default
                 End If
 
 
-                Dim org1 As String
+                Dim savedOrg As String
                 ' Session("orgaa") may be unset. Trim turns that into "", and "" fails the length
                 ' test below.
-                org1 = Session("orgaa")
+                savedOrg = Session("orgaa")
 
 
                 ' This runs only on the first load; on postback DropDownList2 keeps the user's
                 ' choice. The stored name needs at least two characters after Trim.
                 If IsPostBack = False Then
-                    If Len(Trim(org1)) > 1 Then
-                        DropDownList2.SelectedValue = org1
+                    If Len(Trim(savedOrg)) > 1 Then
+                        DropDownList2.SelectedValue = savedOrg
                     End If
                 End If
 
@@ -251,23 +251,23 @@ Partial Public Class _Default
                 ' block. The flag is set to 1 only when the scan below finds a usable naim on a
                 ' first load. Until that happens the rekv check repeats on every request.
                 If Session("babba") <> 1 Then
-                    Dim suka As Decimal
-                    suka = Decimal.Zero
-                    ' suka records whether rekv has a row with nn = 1. The full scan below runs
+                    Dim noRekv1 As Decimal
+                    noRekv1 = Decimal.Zero
+                    ' noRekv1 records whether rekv has a row with nn = 1. The full scan below runs
                     ' only when no such row exists.
                     cmd = New NpgsqlCommand("SELECT nn,pre1,pre2,pre3,pos1,pos2,pos3 FROM rekv where nn=1 ;", con)
                     reader = cmd.ExecuteReader()
 
                     'Если есть строки
                     If reader.HasRows Then
-                        suka = Decimal.Zero
+                        noRekv1 = Decimal.Zero
                     Else
-                        suka = Decimal.One
+                        noRekv1 = Decimal.One
                     End If
                     reader.Close()
 
 
-                    If suka = Decimal.One Then
+                    If noRekv1 = Decimal.One Then
                         ' Rows arrive in descending nn, so the last assignments in the loop come
                         ' from the smallest nn. That row's nn ends in Session("baas"). On a first
                         ' load, the last row with a naim of two or more characters sets
@@ -292,9 +292,9 @@ Partial Public Class _Default
                                         ' Setting Session("babba") to 1 stops this scan for the
                                         ' rest of the session.
                                         Session("babba") = 1
-                                        ' Session("orgaa") is read back as org1 on later requests,
-                                        ' both to preselect DropDownList2 and for the rekv lookup
-                                        ' by naim.
+                                        ' Session("orgaa") is read back as savedOrg on later
+                                        ' requests, both to preselect DropDownList2 and for the rekv
+                                        ' lookup by naim.
                                         Session("orgaa") = reader.GetString(7)
 
                                     End If
@@ -309,13 +309,13 @@ Partial Public Class _Default
                         End If
                         reader.Close()
 
-                        suka = Decimal.Zero
+                        noRekv1 = Decimal.Zero
                     End If
                 End If
 
                 'Определяем запрос
                 cmd = New NpgsqlCommand("SELECT nn,pre1,pre2,pre3,pos1,pos2,pos3 FROM rekv where naim=@naim;", con)
-                cmd.Parameters.AddWithValue("@naim", Trim(org1))
+                cmd.Parameters.AddWithValue("@naim", Trim(savedOrg))
                 reader = cmd.ExecuteReader()
 
                 'Если есть строки
@@ -326,9 +326,9 @@ Partial Public Class _Default
                         Console.WriteLine(reader.GetDecimal(0) & vbTab & reader.GetString(1) & vbTab & reader.GetString(2) & vbTab & reader.GetString(3) & vbTab & reader.GetString(4) & vbTab & reader.GetString(5) & vbTab & reader.GetString(6))
                         Session("baas") = reader.GetDecimal(0)
                         orgNumber = reader.GetDecimal(0)
-                        nn = reader.GetString(1)
-                        nn1 = reader.GetString(2)
-                        nn2 = reader.GetString(3)
+                        pre1 = reader.GetString(1)
+                        pre2 = reader.GetString(2)
+                        pre3 = reader.GetString(3)
                         pos1 = reader.GetString(4)
                         pos2 = reader.GetString(5)
                         pos3 = reader.GetString(6)
@@ -346,7 +346,7 @@ Partial Public Class _Default
                 cmd = New NpgsqlCommand("SELECT nn,pre1,pre2,pre3,pos1,pos2,pos3 FROM rekv where naim=@naim;", con)
                 ' Session("baas") ends as the nn of the last matching rekv row read here. The
                 ' earlier values (1, the usebases nn, the result of the descending scan and the
-                ' stored organisation org1) are only fallbacks.
+                ' stored organisation savedOrg) are only fallbacks.
                 cmd.Parameters.AddWithValue("@naim", Trim(DropDownList2.SelectedValue))
                 reader = cmd.ExecuteReader()
 
@@ -358,9 +358,9 @@ Partial Public Class _Default
                         Console.WriteLine(reader.GetDecimal(0) & vbTab & reader.GetString(1) & vbTab & reader.GetString(2) & vbTab & reader.GetString(3) & vbTab & reader.GetString(4) & vbTab & reader.GetString(5) & vbTab & reader.GetString(6))
                         Session("baas") = reader.GetDecimal(0)
                         orgNumber = reader.GetDecimal(0)
-                        nn = reader.GetString(1)
-                        nn1 = reader.GetString(2)
-                        nn2 = reader.GetString(3)
+                        pre1 = reader.GetString(1)
+                        pre2 = reader.GetString(2)
+                        pre3 = reader.GetString(3)
                         pos1 = reader.GetString(4)
                         pos2 = reader.GetString(5)
                         pos3 = reader.GetString(6)
@@ -378,70 +378,70 @@ Partial Public Class _Default
 
             End Using
 
-            Dim aa As String
-            Dim poss As Integer
-            aa = Request.Url.AbsoluteUri
-            poss = InStrRev(aa, "=")
+            Dim url As String
+            Dim lastEq As Integer
+            url = Request.Url.AbsoluteUri
+            lastEq = InStrRev(url, "=")
 
-            Dim bb As String
+            Dim queryValue As String
 
-            ' Example: for ".../Default.aspx?id=42", poss points at the last "=", bb becomes "42"
-            ' and cc below becomes "id=". With no "=" in the URL, poss is 0 and bb is the whole
-            ' URL.
-            bb = Right(aa, Len(aa) - poss)
+            ' Example: for ".../Default.aspx?id=42", lastEq points at the last "=", queryValue
+            ' becomes "42" and queryKey below becomes "id=". With no "=" in the URL, lastEq is 0 and
+            ' queryValue is the whole URL.
+            queryValue = Right(url, Len(url) - lastEq)
 
-            ' The number in bb later goes through CInt. Whatever text is left after these removals
-            ' must still convert to a whole number, or CInt throws.
-            bb = Replace(bb, "'", "")
-            bb = Replace(bb, "»", "")
-            bb = Replace(bb, "«", "")
-            bb = Replace(bb, "--", "")
-            bb = Replace(bb, "%", "")
-            bb = Replace(bb, "*", "")
-            bb = Replace(bb, "+", "")
-            bb = Replace(bb, "from", "")
-            bb = Replace(bb, "FROM", "")
-            bb = Replace(bb, "or", "")
-            bb = Replace(bb, "OR", "")
-            bb = Replace(bb, "and", "")
-            bb = Replace(bb, "AND", "")
-            bb = Replace(bb, "select", "")
-            bb = Replace(bb, "SELECT", "")
-            bb = Replace(bb, "union", "")
-            bb = Replace(bb, "UNION", "")
-            bb = Replace(bb, "where", "")
-            bb = Replace(bb, "WHERE", "")
-            bb = Replace(bb, "update", "")
-            bb = Replace(bb, "UPDATE", "")
-            bb = Replace(bb, "drop", "")
-            bb = Replace(bb, "DROP", "")
-            bb = Replace(bb, "table", "")
-            bb = Replace(bb, "TABLE", "")
+            ' The number in queryValue later goes through CInt. Whatever text is left after these
+            ' removals must still convert to a whole number, or CInt throws.
+            queryValue = Replace(queryValue, "'", "")
+            queryValue = Replace(queryValue, "»", "")
+            queryValue = Replace(queryValue, "«", "")
+            queryValue = Replace(queryValue, "--", "")
+            queryValue = Replace(queryValue, "%", "")
+            queryValue = Replace(queryValue, "*", "")
+            queryValue = Replace(queryValue, "+", "")
+            queryValue = Replace(queryValue, "from", "")
+            queryValue = Replace(queryValue, "FROM", "")
+            queryValue = Replace(queryValue, "or", "")
+            queryValue = Replace(queryValue, "OR", "")
+            queryValue = Replace(queryValue, "and", "")
+            queryValue = Replace(queryValue, "AND", "")
+            queryValue = Replace(queryValue, "select", "")
+            queryValue = Replace(queryValue, "SELECT", "")
+            queryValue = Replace(queryValue, "union", "")
+            queryValue = Replace(queryValue, "UNION", "")
+            queryValue = Replace(queryValue, "where", "")
+            queryValue = Replace(queryValue, "WHERE", "")
+            queryValue = Replace(queryValue, "update", "")
+            queryValue = Replace(queryValue, "UPDATE", "")
+            queryValue = Replace(queryValue, "drop", "")
+            queryValue = Replace(queryValue, "DROP", "")
+            queryValue = Replace(queryValue, "table", "")
+            queryValue = Replace(queryValue, "TABLE", "")
 
-            Dim cc As String
-            ' cc is the last three characters up to and including the last "=". "id=" selects a
-            ' document number; "if=", "ip=" and "ig=" select rows in the file tables of the chosen
-            ' type. A parameter name of another length, or a URL without "=", gives a cc that
+            Dim queryKey As String
+            ' queryKey is the last three characters up to and including the last "=". "id=" selects
+            ' a document number; "if=", "ip=" and "ig=" select rows in the file tables of the chosen
+            ' type. A parameter name of another length, or a URL without "=", gives a queryKey that
             ' matches none of them, so nothing is stored and the page only redirects.
-            cc = Right(Left(aa, poss), 3)
+            queryKey = Right(Left(url, lastEq), 3)
 
 
             ' Session("jura0") holds the last chosen document type. On first load it restores
             ' DropDownList1 only when it is one of the three known values.
-            filter = Session("jura0")
+            savedType = Session("jura0")
 
             If IsPostBack = False Then
-                If filter = "Входящие" Or filter = "Исходящие" Or filter = "Внутренние" Then
-                    DropDownList1.SelectedValue = filter
+                If savedType = "Входящие" Or savedType = "Исходящие" Or savedType = "Внутренние" Then
+                    DropDownList1.SelectedValue = savedType
                 End If
             Else
                 ' On postback, a type that differs from Session("jura0") means the user switched
                 ' type. All four stored numbers are then reset, whatever the current URL holds.
                 ' Otherwise a number picked under one type would be looked up in another type's
                 ' tables, because all three types share the same session keys.
-                If filter <> DropDownList1.SelectedValue Then
+                If savedType <> DropDownList1.SelectedValue Then
 
-                    If filter = "Входящие" Or filter = "Исходящие" Or filter = "Внутренние" Then
+                    If savedType = "Входящие" Or savedType = "Исходящие" Or savedType = "Внутренние" Then
                         Session("nini") = 0
                         Session("nfnf") = 0
                         Session("nfnfp") = 0
@@ -457,10 +457,10 @@ Partial Public Class _Default
             ' same keys point into other tables in the outgoing and internal blocks.
             If DropDownList1.SelectedValue = "Входящие" Then
                 ' An unset session value compares as 0, so the button stays hidden. If no fotvx
-                ' row matches, btc stays "" and the button shows only the fixed text.
+                ' row matches, fileName stays "" and the button shows only the fixed text.
                 If Session("nfnf") > 0 Then
-                    Dim btc As String
-                    btc = ""
+                    Dim fileName As String
+                    fileName = ""
                     Using con As New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
                         'Определяем запрос
                         Dim cmd = New NpgsqlCommand("SELECT put FROM fotvx where dopn = " + Str(Session("nfnf")) + ";", con)
@@ -474,7 +474,7 @@ Partial Public Class _Default
 
                             'Нами будет обработан каждый элемент в строке
                             While reader.Read
-                                btc = reader.GetString(0)
+                                fileName = reader.GetString(0)
                             End While
                         Else
 
@@ -486,7 +486,7 @@ Partial Public Class _Default
                         con.Close()
 
                     End Using
-                    Button8.Text = "Открыть файл " + Trim(btc)
+                    Button8.Text = "Открыть файл " + Trim(fileName)
                     Button8.Visible = True
                     ' When several file keys are set, the later SetFocus call in this request
                     ' decides where focus lands.
@@ -496,8 +496,8 @@ Partial Public Class _Default
                 End If
 
                 If Session("nfnfp") > 0 Then
-                    Dim btc As String
-                    btc = ""
+                    Dim fileName As String
+                    fileName = ""
                     Using con As New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
                         'Определяем запрос
                         Dim cmd = New NpgsqlCommand("SELECT pdf FROM vxpril where nono = " + Str(Session("nfnfp")) + ";", con)
@@ -511,7 +511,7 @@ Partial Public Class _Default
 
                             'Нами будет обработан каждый элемент в строке
                             While reader.Read
-                                btc = reader.GetString(0)
+                                fileName = reader.GetString(0)
                             End While
                         Else
 
@@ -523,7 +523,7 @@ Partial Public Class _Default
                         con.Close()
 
                     End Using
-                    Button3.Text = "Открыть файл " + Trim(btc)
+                    Button3.Text = "Открыть файл " + Trim(fileName)
                     Button3.Visible = True
                     SetFocus(Button3)
                 Else
@@ -531,8 +531,8 @@ Partial Public Class _Default
                 End If
 
                 If Session("nfnfg") > 0 Then
-                    Dim btc As String
-                    btc = ""
+                    Dim fileName As String
+                    fileName = ""
                     Using con As New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
                         'Определяем запрос
                         Dim cmd = New NpgsqlCommand("SELECT foto1 FROM avxof where dopn = " + Str(Session("nfnfg")) + ";", con)
@@ -546,7 +546,7 @@ Partial Public Class _Default
 
                             'Нами будет обработан каждый элемент в строке
                             While reader.Read
-                                btc = reader.GetString(0)
+                                fileName = reader.GetString(0)
                             End While
                         Else
 
@@ -558,7 +558,7 @@ Partial Public Class _Default
                         con.Close()
 
                     End Using
-                    Button5.Text = "Открыть файл " + Trim(btc)
+                    Button5.Text = "Открыть файл " + Trim(fileName)
                     Button5.Visible = True
                     SetFocus(Button5)
                 Else
@@ -692,17 +692,17 @@ Partial Public Class _Default
                     ' filter only by org.
                     If viv = False Then
 
-                        If cc = "id=" Then
-                            Session("nini") = CInt(bb)
+                        If queryKey = "id=" Then
+                            Session("nini") = CInt(queryValue)
                         End If
-                        If cc = "if=" Then
-                            Session("nfnf") = CInt(bb)
+                        If queryKey = "if=" Then
+                            Session("nfnf") = CInt(queryValue)
                         End If
-                        If cc = "ip=" Then
-                            Session("nfnfp") = CInt(bb)
+                        If queryKey = "ip=" Then
+                            Session("nfnfp") = CInt(queryValue)
                         End If
-                        If cc = "ig=" Then
-                            Session("nfnfg") = CInt(bb)
+                        If queryKey = "ig=" Then
+                            Session("nfnfg") = CInt(queryValue)
                         End If
                         ' Response.Redirect ends the request here by default, so nothing below it
                         ' runs. The next request has a URL ending in "aspx" and takes the display
@@ -714,7 +714,7 @@ Partial Public Class _Default
                         ' this user. The file keys were zeroed just above, so a missing row or a
                         ' failed check leaves them at 0. Session("nini") is not zeroed first, so
                         ' when no vx row has that nom it keeps its earlier value.
-                        If cc = "id=" Then
+                        If queryKey = "id=" Then
                             ' coalesce turns NULL otvall values into '' because GetString cannot
                             ' read NULL. The other columns selected here are read the same way, so
                             ' they must not be NULL.
@@ -722,7 +722,7 @@ Partial Public Class _Default
                                 'Определяем запрос
                                 Dim cmd = New NpgsqlCommand("SELECT pop1, pop2, pop3, pop4, pop5, Pol, Dop6, coalesce(otvall, ''),coalesce(otvall1, ''), coalesce(otvall2, ''), coalesce(otvall3, '')" _
                                                             + " FROM vx where nom = @bb;", con)
-                                cmd.Parameters.AddWithValue("@bb", CInt(bb))
+                                cmd.Parameters.AddWithValue("@bb", CInt(queryValue))
 
                                 con.Open()
 
@@ -745,7 +745,7 @@ Partial Public Class _Default
                                         If (Trim(reader.GetString(0)) = Session("usverr")) Or (Trim(reader.GetString(1)) = Session("usverr")) Or (Trim(reader.GetString(2)) = Session("usverr")) Or (Trim(reader.GetString(3)) = Session("usverr")) Or (Trim(reader.GetString(4)) = Session("usverr")) Or
                                         (Trim(reader.GetString(0)) = Session("aad")) Or (Trim(reader.GetString(1)) = Session("aad")) Or (Trim(reader.GetString(2)) = Session("aad")) Or (Trim(reader.GetString(3)) = Session("aad")) Or (Trim(reader.GetString(4)) = Session("aad")) Or
                                             (Trim(reader.GetString(5)) = Session("usverr")) Or (Trim(reader.GetString(6)) = Session("usverr")) Or (InStr(1, Trim(reader.GetString(7)), Session("usverr")) > 0) Or (InStr(1, Trim(reader.GetString(8)), Session("usverr")) > 0) Or (InStr(1, Trim(reader.GetString(9)), Session("usverr")) > 0) Or (InStr(1, Trim(reader.GetString(10)), Session("usverr")) > 0) Then
-                                            Session("nini") = CInt(bb)
+                                            Session("nini") = CInt(queryValue)
                                         Else
                                             Session("nini") = 0
                                         End If
@@ -763,16 +763,16 @@ Partial Public Class _Default
                             End Using
                         End If
 
-                        If cc = "if=" Then
+                        If queryKey = "if=" Then
                             Using con As New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
                                 'Определяем запрос
-                                Dim bbnnreg As Decimal
+                                Dim parentNom As Decimal
                                 ' A file row points to its document through nnreg, and the check
-                                ' then runs on that document. Without a file row, bbnnreg stays 0
+                                ' then runs on that document. Without a file row, parentNom stays 0
                                 ' and the second query looks for document 0. When that finds
                                 ' nothing, Session("nfnf") keeps the 0 set above.
                                 Dim cmd = New NpgsqlCommand("SELECT nnreg FROM fotvx where dopn = @bb;", con)
-                                cmd.Parameters.AddWithValue("@bb", CInt(bb))
+                                cmd.Parameters.AddWithValue("@bb", CInt(queryValue))
                                 con.Open()
 
                                 'Устанавливаем соединение с БД.
@@ -784,7 +784,7 @@ Partial Public Class _Default
                                     'Нами будет обработан каждый элемент в строке
                                     While reader.Read
                                         Console.WriteLine(reader.GetDecimal(0))
-                                        bbnnreg = reader.GetDecimal(0)
+                                        parentNom = reader.GetDecimal(0)
 
 
                                     End While
@@ -797,7 +797,7 @@ Partial Public Class _Default
                                 reader.Close()
 
                                 cmd = New NpgsqlCommand("SELECT pop1, pop2, pop3, pop4, pop5, Pol, Dop6, coalesce(otvall, ''),coalesce(otvall1, ''), coalesce(otvall2, ''), coalesce(otvall3, '')" _
-                                                            + " FROM vx where nom = " + Str(bbnnreg) + ";", con)
+                                                            + " FROM vx where nom = " + Str(parentNom) + ";", con)
 
                                 reader = cmd.ExecuteReader()
 
@@ -810,7 +810,7 @@ Partial Public Class _Default
                                         If (Trim(reader.GetString(0)) = Session("usverr")) Or (Trim(reader.GetString(1)) = Session("usverr")) Or (Trim(reader.GetString(2)) = Session("usverr")) Or (Trim(reader.GetString(3)) = Session("usverr")) Or (Trim(reader.GetString(4)) = Session("usverr")) Or
                                         (Trim(reader.GetString(0)) = Session("aad")) Or (Trim(reader.GetString(1)) = Session("aad")) Or (Trim(reader.GetString(2)) = Session("aad")) Or (Trim(reader.GetString(3)) = Session("aad")) Or (Trim(reader.GetString(4)) = Session("aad")) Or
                                         (Trim(reader.GetString(5)) = Session("usverr")) Or (Trim(reader.GetString(6)) = Session("usverr")) Or (InStr(1, Trim(reader.GetString(7)), Session("usverr")) > 0) Or (InStr(1, Trim(reader.GetString(8)), Session("usverr")) > 0) Or (InStr(1, Trim(reader.GetString(9)), Session("usverr")) > 0) Or (InStr(1, Trim(reader.GetString(10)), Session("usverr")) > 0) Then
-                                            Session("nfnf") = CInt(bb)
+                                            Session("nfnf") = CInt(queryValue)
                                         Else
                                             Session("nfnf") = 0
                                         End If
@@ -828,14 +828,14 @@ Partial Public Class _Default
                             End Using
                         End If
 
-                        If cc = "ip=" Then
+                        If queryKey = "ip=" Then
                             Using con As New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
                                 'Определяем запрос
-                                Dim bbnnreg As Decimal
+                                Dim parentNom As Decimal
                                 ' An attachment row in vxpril points to its document through nomm
-                                ' rather than nnreg. A missing row leaves bbnnreg at 0.
+                                ' rather than nnreg. A missing row leaves parentNom at 0.
                                 Dim cmd = New NpgsqlCommand("SELECT nomm FROM vxpril where nono = @bb;", con)
-                                cmd.Parameters.AddWithValue("@bb", CInt(bb))
+                                cmd.Parameters.AddWithValue("@bb", CInt(queryValue))
                                 con.Open()
 
                                 'Устанавливаем соединение с БД.
@@ -847,7 +847,7 @@ Partial Public Class _Default
                                     'Нами будет обработан каждый элемент в строке
                                     While reader.Read
                                         Console.WriteLine(reader.GetDecimal(0))
-                                        bbnnreg = reader.GetDecimal(0)
+                                        parentNom = reader.GetDecimal(0)
 
 
                                     End While
@@ -860,7 +860,7 @@ Partial Public Class _Default
                                 reader.Close()
 
                                 cmd = New NpgsqlCommand("SELECT pop1, pop2, pop3, pop4, pop5, Pol, Dop6, coalesce(otvall, ''),coalesce(otvall1, ''), coalesce(otvall2, ''), coalesce(otvall3, '')" _
-                                                            + " FROM vx where nom = " + Str(bbnnreg) + ";", con)
+                                                            + " FROM vx where nom = " + Str(parentNom) + ";", con)
 
                                 reader = cmd.ExecuteReader()
 
@@ -873,7 +873,7 @@ Partial Public Class _Default
                                         If (Trim(reader.GetString(0)) = Session("usverr")) Or (Trim(reader.GetString(1)) = Session("usverr")) Or (Trim(reader.GetString(2)) = Session("usverr")) Or (Trim(reader.GetString(3)) = Session("usverr")) Or (Trim(reader.GetString(4)) = Session("usverr")) Or
                                         (Trim(reader.GetString(0)) = Session("aad")) Or (Trim(reader.GetString(1)) = Session("aad")) Or (Trim(reader.GetString(2)) = Session("aad")) Or (Trim(reader.GetString(3)) = Session("aad")) Or (Trim(reader.GetString(4)) = Session("aad")) Or
                                         (Trim(reader.GetString(5)) = Session("usverr")) Or (Trim(reader.GetString(6)) = Session("usverr")) Or (InStr(1, Trim(reader.GetString(7)), Session("usverr")) > 0) Or (InStr(1, Trim(reader.GetString(8)), Session("usverr")) > 0) Or (InStr(1, Trim(reader.GetString(9)), Session("usverr")) > 0) Or (InStr(1, Trim(reader.GetString(10)), Session("usverr")) > 0) Then
-                                            Session("nfnfp") = CInt(bb)
+                                            Session("nfnfp") = CInt(queryValue)
                                         Else
                                             Session("nfnfp") = 0
                                         End If
@@ -891,13 +891,13 @@ Partial Public Class _Default
                             End Using
                         End If
 
-                        If cc = "ig=" Then
+                        If queryKey = "ig=" Then
                             Using con As New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
                                 'Определяем запрос
-                                Dim bbnnreg As Decimal
+                                Dim parentNom As Decimal
                                 ' An avxof row points to its document through nnreg, as for fotvx.
                                 Dim cmd = New NpgsqlCommand("SELECT nnreg FROM avxof where dopn = @bb;", con)
-                                cmd.Parameters.AddWithValue("@bb", CInt(bb))
+                                cmd.Parameters.AddWithValue("@bb", CInt(queryValue))
                                 con.Open()
 
                                 'Устанавливаем соединение с БД.
@@ -909,7 +909,7 @@ Partial Public Class _Default
                                     'Нами будет обработан каждый элемент в строке
                                     While reader.Read
                                         Console.WriteLine(reader.GetDecimal(0))
-                                        bbnnreg = reader.GetDecimal(0)
+                                        parentNom = reader.GetDecimal(0)
 
 
                                     End While
@@ -922,7 +922,7 @@ Partial Public Class _Default
                                 reader.Close()
 
                                 cmd = New NpgsqlCommand("SELECT pop1, pop2, pop3, pop4, pop5, Pol, Dop6, coalesce(otvall, ''),coalesce(otvall1, ''), coalesce(otvall2, ''), coalesce(otvall3, '')" _
-                                                            + " FROM vx where nom = " + Str(bbnnreg) + ";", con)
+                                                            + " FROM vx where nom = " + Str(parentNom) + ";", con)
 
                                 reader = cmd.ExecuteReader()
 
@@ -935,7 +935,7 @@ Partial Public Class _Default
                                         If (Trim(reader.GetString(0)) = Session("usverr")) Or (Trim(reader.GetString(1)) = Session("usverr")) Or (Trim(reader.GetString(2)) = Session("usverr")) Or (Trim(reader.GetString(3)) = Session("usverr")) Or (Trim(reader.GetString(4)) = Session("usverr")) Or
                                         (Trim(reader.GetString(0)) = Session("aad")) Or (Trim(reader.GetString(1)) = Session("aad")) Or (Trim(reader.GetString(2)) = Session("aad")) Or (Trim(reader.GetString(3)) = Session("aad")) Or (Trim(reader.GetString(4)) = Session("aad")) Or
                                         (Trim(reader.GetString(5)) = Session("usverr")) Or (Trim(reader.GetString(6)) = Session("usverr")) Or (InStr(1, Trim(reader.GetString(7)), Session("usverr")) > 0) Or (InStr(1, Trim(reader.GetString(8)), Session("usverr")) > 0) Or (InStr(1, Trim(reader.GetString(9)), Session("usverr")) > 0) Or (InStr(1, Trim(reader.GetString(10)), Session("usverr")) > 0) Then
-                                            Session("nfnfg") = CInt(bb)
+                                            Session("nfnfg") = CInt(queryValue)
                                         Else
                                             Session("nfnfg") = 0
                                         End If
@@ -968,10 +968,9 @@ Partial Public Class _Default
             ' In the outgoing block only "id=", "if=" and "ig=" are acted on, and the file keys
             ' point into fotis and aisof. Session("nfnfp") is neither shown nor cleared here.
             If DropDownList1.SelectedValue = "Исходящие" Then
-                Dim adar As String
                 If Session("nfnf") > 0 Then
-
-                    adar = ""
+                    Dim fileName As String
+                    fileName = ""
                     Using con As New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
                         'Определяем запрос
                         Dim cmd = New NpgsqlCommand("SELECT put FROM fotis where dopn = " + Str(Session("nfnf")) + ";", con)
@@ -985,7 +984,7 @@ Partial Public Class _Default
 
                             'Нами будет обработан каждый элемент в строке
                             While reader.Read
-                                adar = reader.GetString(0)
+                                fileName = reader.GetString(0)
 
 
                             End While
@@ -999,17 +998,17 @@ Partial Public Class _Default
                         con.Close()
 
                     End Using
-                    ' If no fotis row matches, adar stays "" and the button shows only the fixed
+                    ' If no fotis row matches, fileName stays "" and the button shows only the fixed
                     ' text.
-                    Button1.Text = "Открыть файл " + Trim(adar)
+                    Button1.Text = "Открыть файл " + Trim(fileName)
                     Button1.Visible = True
                     SetFocus(Button1)
                 Else
                     Button1.Visible = False
                 End If
                 If Session("nfnfg") > 0 Then
-                    Dim btc As String
-                    btc = ""
+                    Dim fileName As String
+                    fileName = ""
                     Using con As New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
                         'Определяем запрос
                         Dim cmd = New NpgsqlCommand("SELECT foto1 FROM aisof where dopn = " + Str(Session("nfnfg")) + ";", con)
@@ -1023,7 +1022,7 @@ Partial Public Class _Default
 
                             'Нами будет обработан каждый элемент в строке
                             While reader.Read
-                                btc = reader.GetString(0)
+                                fileName = reader.GetString(0)
                             End While
                         Else
 
@@ -1035,7 +1034,7 @@ Partial Public Class _Default
                         con.Close()
 
                     End Using
-                    Button6.Text = "Открыть файл " + Trim(btc)
+                    Button6.Text = "Открыть файл " + Trim(fileName)
                     Button6.Visible = True
                     SetFocus(Button6)
                 Else
@@ -1172,23 +1171,23 @@ Partial Public Class _Default
                     ' key.
                     If viv = False Then
 
-                        If cc = "id=" Then
-                            Session("nini") = CInt(bb)
+                        If queryKey = "id=" Then
+                            Session("nini") = CInt(queryValue)
                         End If
-                        If cc = "if=" Then
-                            Session("nfnf") = CInt(bb)
+                        If queryKey = "if=" Then
+                            Session("nfnf") = CInt(queryValue)
                         End If
-                        If cc = "ig=" Then
-                            Session("nfnfg") = CInt(bb)
+                        If queryKey = "ig=" Then
+                            Session("nfnfg") = CInt(queryValue)
                         End If
                         Response.Redirect("Default.aspx")
                     Else
 
-                        If cc = "id=" Then
+                        If queryKey = "id=" Then
                             Using con As New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
                                 'Определяем запрос
                                 Dim cmd = New NpgsqlCommand("SELECT pop1, pop2, pop3, pop4, pop5, Otprav, Ispol FROM ish where nomis = @bb;", con)
-                                cmd.Parameters.AddWithValue("@bb", CInt(bb))
+                                cmd.Parameters.AddWithValue("@bb", CInt(queryValue))
                                 con.Open()
 
 
@@ -1209,7 +1208,7 @@ Partial Public Class _Default
                                         If (Trim(reader.GetString(0)) = Session("usverr")) Or (Trim(reader.GetString(1)) = Session("usverr")) Or (Trim(reader.GetString(2)) = Session("usverr")) Or (Trim(reader.GetString(3)) = Session("usverr")) Or (Trim(reader.GetString(4)) = Session("usverr")) Or
                                             (Trim(reader.GetString(0)) = Session("aad")) Or (Trim(reader.GetString(1)) = Session("aad")) Or (Trim(reader.GetString(2)) = Session("aad")) Or (Trim(reader.GetString(3)) = Session("aad")) Or (Trim(reader.GetString(4)) = Session("aad")) Or
                                             (Trim(reader.GetString(5)) = Session("usverr")) Or (Trim(reader.GetString(6)) = Session("usverr")) Then
-                                            Session("nini") = CInt(bb)
+                                            Session("nini") = CInt(queryValue)
                                         Else
                                             Session("nini") = 0
                                         End If
@@ -1227,12 +1226,12 @@ Partial Public Class _Default
                             End Using
                         End If
 
-                        If cc = "if=" Then
+                        If queryKey = "if=" Then
                             Using con As New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
                                 'Определяем запрос
-                                Dim bbnnreg As Decimal
+                                Dim parentNom As Decimal
                                 Dim cmd = New NpgsqlCommand("SELECT nnreg FROM fotis where dopn = @bb;", con)
-                                cmd.Parameters.AddWithValue("@bb", CInt(bb))
+                                cmd.Parameters.AddWithValue("@bb", CInt(queryValue))
                                 con.Open()
 
                                 'Устанавливаем соединение с БД.
@@ -1244,7 +1243,7 @@ Partial Public Class _Default
                                     'Нами будет обработан каждый элемент в строке
                                     While reader.Read
                                         Console.WriteLine(reader.GetDecimal(0))
-                                        bbnnreg = reader.GetDecimal(0)
+                                        parentNom = reader.GetDecimal(0)
 
 
                                     End While
@@ -1257,8 +1256,8 @@ Partial Public Class _Default
                                 reader.Close()
 
                                 ' This is the same parent lookup as for incoming files. A missing
-                                ' fotis row leaves bbnnreg at 0.
-                                cmd = New NpgsqlCommand("SELECT pop1, pop2, pop3, pop4, pop5, Otprav, Ispol FROM ish where nomis = " + Str(bbnnreg) + ";", con)
+                                ' fotis row leaves parentNom at 0.
+                                cmd = New NpgsqlCommand("SELECT pop1, pop2, pop3, pop4, pop5, Otprav, Ispol FROM ish where nomis = " + Str(parentNom) + ";", con)
 
                                 reader = cmd.ExecuteReader()
 
@@ -1273,7 +1272,7 @@ Partial Public Class _Default
                                         If (Trim(reader.GetString(0)) = Session("usverr")) Or (Trim(reader.GetString(1)) = Session("usverr")) Or (Trim(reader.GetString(2)) = Session("usverr")) Or (Trim(reader.GetString(3)) = Session("usverr")) Or (Trim(reader.GetString(4)) = Session("usverr")) Or
                                             (Trim(reader.GetString(0)) = Session("aad")) Or (Trim(reader.GetString(1)) = Session("aad")) Or (Trim(reader.GetString(2)) = Session("aad")) Or (Trim(reader.GetString(3)) = Session("aad")) Or (Trim(reader.GetString(4)) = Session("aad")) Or
                                             (Trim(reader.GetString(5)) = Session("usverr")) Or (Trim(reader.GetString(6)) = Session("usverr")) Then
-                                            Session("nfnf") = CInt(bb)
+                                            Session("nfnf") = CInt(queryValue)
                                         Else
                                             Session("nfnf") = 0
                                         End If
@@ -1291,13 +1290,13 @@ Partial Public Class _Default
                             End Using
                         End If
 
-                        If cc = "ig=" Then
+                        If queryKey = "ig=" Then
                             Using con As New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
                                 'Определяем запрос
-                                Dim bbnnreg As Decimal
+                                Dim parentNom As Decimal
                                 ' An aisof row points to its outgoing document through nnreg.
                                 Dim cmd = New NpgsqlCommand("SELECT nnreg FROM aisof where dopn = @bb;", con)
-                                cmd.Parameters.AddWithValue("@bb", CInt(bb))
+                                cmd.Parameters.AddWithValue("@bb", CInt(queryValue))
                                 con.Open()
 
                                 'Устанавливаем соединение с БД.
@@ -1309,7 +1308,7 @@ Partial Public Class _Default
                                     'Нами будет обработан каждый элемент в строке
                                     While reader.Read
                                         Console.WriteLine(reader.GetDecimal(0))
-                                        bbnnreg = reader.GetDecimal(0)
+                                        parentNom = reader.GetDecimal(0)
 
 
                                     End While
@@ -1321,7 +1320,7 @@ Partial Public Class _Default
 
                                 reader.Close()
 
-                                cmd = New NpgsqlCommand("SELECT pop1, pop2, pop3, pop4, pop5, Otprav, Ispol FROM ish where nomis = " + Str(bbnnreg) + ";", con)
+                                cmd = New NpgsqlCommand("SELECT pop1, pop2, pop3, pop4, pop5, Otprav, Ispol FROM ish where nomis = " + Str(parentNom) + ";", con)
 
                                 reader = cmd.ExecuteReader()
 
@@ -1336,7 +1335,7 @@ Partial Public Class _Default
                                         If (Trim(reader.GetString(0)) = Session("usverr")) Or (Trim(reader.GetString(1)) = Session("usverr")) Or (Trim(reader.GetString(2)) = Session("usverr")) Or (Trim(reader.GetString(3)) = Session("usverr")) Or (Trim(reader.GetString(4)) = Session("usverr")) Or
                                             (Trim(reader.GetString(0)) = Session("aad")) Or (Trim(reader.GetString(1)) = Session("aad")) Or (Trim(reader.GetString(2)) = Session("aad")) Or (Trim(reader.GetString(3)) = Session("aad")) Or (Trim(reader.GetString(4)) = Session("aad")) Or
                                             (Trim(reader.GetString(5)) = Session("usverr")) Or (Trim(reader.GetString(6)) = Session("usverr")) Then
-                                            Session("nfnfg") = CInt(bb)
+                                            Session("nfnfg") = CInt(queryValue)
                                         Else
                                             Session("nfnfg") = 0
                                         End If
@@ -1364,8 +1363,8 @@ Partial Public Class _Default
             ' document comes from vnu by nomis.
             If DropDownList1.SelectedValue = "Внутренние" Then
                 If Session("nfnf") > 0 Then
-                    Dim btc As String
-                    btc = ""
+                    Dim fileName As String
+                    fileName = ""
                     Using con As New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
                         'Определяем запрос
                         Dim cmd = New NpgsqlCommand("SELECT put FROM fotvnu where dopn = " + Str(Session("nfnf")) + ";", con)
@@ -1379,7 +1378,7 @@ Partial Public Class _Default
 
                             'Нами будет обработан каждый элемент в строке
                             While reader.Read
-                                btc = reader.GetString(0)
+                                fileName = reader.GetString(0)
                             End While
                         Else
 
@@ -1391,7 +1390,7 @@ Partial Public Class _Default
                         con.Close()
 
                     End Using
-                    Button2.Text = "Открыть файл " + Trim(btc)
+                    Button2.Text = "Открыть файл " + Trim(fileName)
                     Button2.Visible = True
                     SetFocus(Button2)
                 Else
@@ -1399,8 +1398,8 @@ Partial Public Class _Default
                 End If
 
                 If Session("nfnfp") > 0 Then
-                    Dim btc As String
-                    btc = ""
+                    Dim fileName As String
+                    fileName = ""
                     Using con As New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
                         'Определяем запрос
                         Dim cmd = New NpgsqlCommand("SELECT pdf FROM vnpril where nono = " + Str(Session("nfnfp")) + ";", con)
@@ -1414,7 +1413,7 @@ Partial Public Class _Default
 
                             'Нами будет обработан каждый элемент в строке
                             While reader.Read
-                                btc = reader.GetString(0)
+                                fileName = reader.GetString(0)
                             End While
                         Else
 
@@ -1427,7 +1426,7 @@ Partial Public Class _Default
 
                     End Using
 
-                    Button4.Text = "Открыть файл " + Trim(btc)
+                    Button4.Text = "Открыть файл " + Trim(fileName)
                     Button4.Visible = True
                     SetFocus(Button4)
                 Else
@@ -1435,8 +1434,8 @@ Partial Public Class _Default
                 End If
 
                 If Session("nfnfg") > 0 Then
-                    Dim btc As String
-                    btc = ""
+                    Dim fileName As String
+                    fileName = ""
                     Using con As New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
                         'Определяем запрос
                         Dim cmd = New NpgsqlCommand("SELECT foto1 FROM avnof where dopn = " + Str(Session("nfnfg")) + ";", con)
@@ -1450,7 +1449,7 @@ Partial Public Class _Default
 
                             'Нами будет обработан каждый элемент в строке
                             While reader.Read
-                                btc = reader.GetString(0)
+                                fileName = reader.GetString(0)
                             End While
                         Else
 
@@ -1463,7 +1462,7 @@ Partial Public Class _Default
 
                     End Using
 
-                    Button7.Text = "Открыть файл " + Trim(btc)
+                    Button7.Text = "Открыть файл " + Trim(fileName)
                     Button7.Visible = True
                     SetFocus(Button7)
                 Else
@@ -1572,27 +1571,27 @@ Partial Public Class _Default
 
                     If viv = False Then
 
-                        If cc = "id=" Then
-                            Session("nini") = CInt(bb)
+                        If queryKey = "id=" Then
+                            Session("nini") = CInt(queryValue)
                         End If
-                        If cc = "if=" Then
-                            Session("nfnf") = CInt(bb)
+                        If queryKey = "if=" Then
+                            Session("nfnf") = CInt(queryValue)
                         End If
-                        If cc = "ip=" Then
-                            Session("nfnfp") = CInt(bb)
+                        If queryKey = "ip=" Then
+                            Session("nfnfp") = CInt(queryValue)
                         End If
-                        If cc = "ig=" Then
-                            Session("nfnfg") = CInt(bb)
+                        If queryKey = "ig=" Then
+                            Session("nfnfg") = CInt(queryValue)
                         End If
                         Response.Redirect("Default.aspx")
                     Else
 
-                        If cc = "id=" Then
+                        If queryKey = "id=" Then
                             Using con As New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
                                 'Определяем запрос
                                 Dim cmd = New NpgsqlCommand("SELECT pop1, pop2, pop3, pop4, pop5, poluch, Otprav, Ispol, coalesce(otvall, ''),coalesce(otvall1, ''), coalesce(otvall2, ''), coalesce(otvall3, '')" _
                                                             + " FROM vnu where nomis = @bb;", con)
-                                cmd.Parameters.AddWithValue("@bb", CInt(bb))
+                                cmd.Parameters.AddWithValue("@bb", CInt(queryValue))
 
                                 con.Open()
 
@@ -1614,7 +1613,7 @@ Partial Public Class _Default
                                         If (Trim(reader.GetString(0)) = Session("usverr")) Or (Trim(reader.GetString(1)) = Session("usverr")) Or (Trim(reader.GetString(2)) = Session("usverr")) Or (Trim(reader.GetString(3)) = Session("usverr")) Or (Trim(reader.GetString(4)) = Session("usverr")) Or
                                         (Trim(reader.GetString(0)) = Session("aad")) Or (Trim(reader.GetString(1)) = Session("aad")) Or (Trim(reader.GetString(2)) = Session("aad")) Or (Trim(reader.GetString(3)) = Session("aad")) Or (Trim(reader.GetString(4)) = Session("aad")) Or
                                         (Trim(reader.GetString(5)) = Session("usverr")) Or (Trim(reader.GetString(6)) = Session("usverr")) Or (Trim(reader.GetString(7)) = Session("usverr")) Or (InStr(1, Trim(reader.GetString(8)), Session("usverr")) > 0) Or (InStr(1, Trim(reader.GetString(9)), Session("usverr")) > 0) Or (InStr(1, Trim(reader.GetString(10)), Session("usverr")) > 0) Or (InStr(1, Trim(reader.GetString(11)), Session("usverr")) > 0) Then
-                                            Session("nini") = CInt(bb)
+                                            Session("nini") = CInt(queryValue)
                                         Else
                                             Session("nini") = 0
                                         End If
@@ -1632,12 +1631,12 @@ Partial Public Class _Default
                         End If
 
 
-                        If cc = "if=" Then
+                        If queryKey = "if=" Then
                             Using con As New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
                                 'Определяем запрос
-                                Dim bbnnreg As Decimal
+                                Dim parentNom As Decimal
                                 Dim cmd = New NpgsqlCommand("SELECT nnreg FROM fotvnu where dopn = @bb;", con)
-                                cmd.Parameters.AddWithValue("@bb", CInt(bb))
+                                cmd.Parameters.AddWithValue("@bb", CInt(queryValue))
                                 con.Open()
 
                                 'Устанавливаем соединение с БД.
@@ -1649,7 +1648,7 @@ Partial Public Class _Default
                                     'Нами будет обработан каждый элемент в строке
                                     While reader.Read
                                         Console.WriteLine(reader.GetDecimal(0))
-                                        bbnnreg = reader.GetDecimal(0)
+                                        parentNom = reader.GetDecimal(0)
 
 
                                     End While
@@ -1662,7 +1661,7 @@ Partial Public Class _Default
                                 reader.Close()
 
                                 cmd = New NpgsqlCommand("SELECT pop1, pop2, pop3, pop4, pop5, poluch, Otprav, Ispol, coalesce(otvall, ''),coalesce(otvall1, ''), coalesce(otvall2, ''), coalesce(otvall3, '')" _
-                                                            + " FROM vnu where nomis = " + Str(bbnnreg) + ";", con)
+                                                            + " FROM vnu where nomis = " + Str(parentNom) + ";", con)
 
                                 reader = cmd.ExecuteReader()
 
@@ -1676,7 +1675,7 @@ Partial Public Class _Default
                                         If (Trim(reader.GetString(0)) = Session("usverr")) Or (Trim(reader.GetString(1)) = Session("usverr")) Or (Trim(reader.GetString(2)) = Session("usverr")) Or (Trim(reader.GetString(3)) = Session("usverr")) Or (Trim(reader.GetString(4)) = Session("usverr")) Or
                                         (Trim(reader.GetString(0)) = Session("aad")) Or (Trim(reader.GetString(1)) = Session("aad")) Or (Trim(reader.GetString(2)) = Session("aad")) Or (Trim(reader.GetString(3)) = Session("aad")) Or (Trim(reader.GetString(4)) = Session("aad")) Or
                                         (Trim(reader.GetString(5)) = Session("usverr")) Or (Trim(reader.GetString(6)) = Session("usverr")) Or (Trim(reader.GetString(7)) = Session("usverr")) Or (InStr(1, Trim(reader.GetString(8)), Session("usverr")) > 0) Or (InStr(1, Trim(reader.GetString(9)), Session("usverr")) > 0) Or (InStr(1, Trim(reader.GetString(10)), Session("usverr")) > 0) Or (InStr(1, Trim(reader.GetString(11)), Session("usverr")) > 0) Then
-                                            Session("nfnf") = CInt(bb)
+                                            Session("nfnf") = CInt(queryValue)
                                         Else
                                             Session("nfnf") = 0
                                         End If
@@ -1693,14 +1692,14 @@ Partial Public Class _Default
                             End Using
                         End If
 
-                        If cc = "ip=" Then
+                        If queryKey = "ip=" Then
                             Using con As New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
                                 'Определяем запрос
-                                Dim bbnnreg As Decimal
+                                Dim parentNom As Decimal
                                 ' A vnpril row points to its document through nomm; a missing row
-                                ' leaves bbnnreg at 0.
+                                ' leaves parentNom at 0.
                                 Dim cmd = New NpgsqlCommand("SELECT nomm FROM vnpril where nono = @bb;", con)
-                                cmd.Parameters.AddWithValue("@bb", CInt(bb))
+                                cmd.Parameters.AddWithValue("@bb", CInt(queryValue))
                                 con.Open()
 
                                 'Устанавливаем соединение с БД.
@@ -1712,7 +1711,7 @@ Partial Public Class _Default
                                     'Нами будет обработан каждый элемент в строке
                                     While reader.Read
                                         Console.WriteLine(reader.GetDecimal(0))
-                                        bbnnreg = reader.GetDecimal(0)
+                                        parentNom = reader.GetDecimal(0)
 
 
                                     End While
@@ -1725,7 +1724,7 @@ Partial Public Class _Default
                                 reader.Close()
 
                                 cmd = New NpgsqlCommand("SELECT pop1, pop2, pop3, pop4, pop5, poluch, Otprav, Ispol, coalesce(otvall, ''),coalesce(otvall1, ''), coalesce(otvall2, ''), coalesce(otvall3, '')" _
-                                                            + " FROM vnu where nomis = " + Str(bbnnreg) + ";", con)
+                                                            + " FROM vnu where nomis = " + Str(parentNom) + ";", con)
 
                                 reader = cmd.ExecuteReader()
 
@@ -1739,7 +1738,7 @@ Partial Public Class _Default
                                         If (Trim(reader.GetString(0)) = Session("usverr")) Or (Trim(reader.GetString(1)) = Session("usverr")) Or (Trim(reader.GetString(2)) = Session("usverr")) Or (Trim(reader.GetString(3)) = Session("usverr")) Or (Trim(reader.GetString(4)) = Session("usverr")) Or
                                         (Trim(reader.GetString(0)) = Session("aad")) Or (Trim(reader.GetString(1)) = Session("aad")) Or (Trim(reader.GetString(2)) = Session("aad")) Or (Trim(reader.GetString(3)) = Session("aad")) Or (Trim(reader.GetString(4)) = Session("aad")) Or
                                         (Trim(reader.GetString(5)) = Session("usverr")) Or (Trim(reader.GetString(6)) = Session("usverr")) Or (Trim(reader.GetString(7)) = Session("usverr")) Or (InStr(1, Trim(reader.GetString(8)), Session("usverr")) > 0) Or (InStr(1, Trim(reader.GetString(9)), Session("usverr")) > 0) Or (InStr(1, Trim(reader.GetString(10)), Session("usverr")) > 0) Or (InStr(1, Trim(reader.GetString(11)), Session("usverr")) > 0) Then
-                                            Session("nfnfp") = CInt(bb)
+                                            Session("nfnfp") = CInt(queryValue)
                                         Else
                                             Session("nfnfp") = 0
                                         End If
@@ -1756,12 +1755,12 @@ Partial Public Class _Default
                             End Using
                         End If
 
-                        If cc = "ig=" Then
+                        If queryKey = "ig=" Then
                             Using con As New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
                                 'Определяем запрос
-                                Dim bbnnreg As Decimal
+                                Dim parentNom As Decimal
                                 Dim cmd = New NpgsqlCommand("SELECT nnreg FROM avnof where dopn = @bb;", con)
-                                cmd.Parameters.AddWithValue("@bb", CInt(bb))
+                                cmd.Parameters.AddWithValue("@bb", CInt(queryValue))
                                 con.Open()
 
                                 'Устанавливаем соединение с БД.
@@ -1773,7 +1772,7 @@ Partial Public Class _Default
                                     'Нами будет обработан каждый элемент в строке
                                     While reader.Read
                                         Console.WriteLine(reader.GetDecimal(0))
-                                        bbnnreg = reader.GetDecimal(0)
+                                        parentNom = reader.GetDecimal(0)
 
                                     End While
                                 Else
@@ -1785,7 +1784,7 @@ Partial Public Class _Default
                                 reader.Close()
 
                                 cmd = New NpgsqlCommand("SELECT pop1, pop2, pop3, pop4, pop5, poluch, Otprav, Ispol, coalesce(otvall, ''),coalesce(otvall1, ''), coalesce(otvall2, ''), coalesce(otvall3, '')" _
-                                                            + " FROM vnu where nomis = " + Str(bbnnreg) + ";", con)
+                                                            + " FROM vnu where nomis = " + Str(parentNom) + ";", con)
 
                                 reader = cmd.ExecuteReader()
 
@@ -1799,7 +1798,7 @@ Partial Public Class _Default
                                         If (Trim(reader.GetString(0)) = Session("usverr")) Or (Trim(reader.GetString(1)) = Session("usverr")) Or (Trim(reader.GetString(2)) = Session("usverr")) Or (Trim(reader.GetString(3)) = Session("usverr")) Or (Trim(reader.GetString(4)) = Session("usverr")) Or
                                         (Trim(reader.GetString(0)) = Session("aad")) Or (Trim(reader.GetString(1)) = Session("aad")) Or (Trim(reader.GetString(2)) = Session("aad")) Or (Trim(reader.GetString(3)) = Session("aad")) Or (Trim(reader.GetString(4)) = Session("aad")) Or
                                         (Trim(reader.GetString(5)) = Session("usverr")) Or (Trim(reader.GetString(6)) = Session("usverr")) Or (Trim(reader.GetString(7)) = Session("usverr")) Or (InStr(1, Trim(reader.GetString(8)), Session("usverr")) > 0) Or (InStr(1, Trim(reader.GetString(9)), Session("usverr")) > 0) Or (InStr(1, Trim(reader.GetString(10)), Session("usverr")) > 0) Or (InStr(1, Trim(reader.GetString(11)), Session("usverr")) > 0) Then
-                                            Session("nfnfg") = CInt(bb)
+                                            Session("nfnfg") = CInt(queryValue)
                                         Else
                                             Session("nfnfg") = 0
                                         End If
@@ -1836,11 +1835,11 @@ Partial Public Class _Default
 
             ' Session("filter") restores the status list on first load, but only for its four
             ' known values.
-            serch = Session("filter")
+            savedStatus = Session("filter")
 
             If IsPostBack = False Then
-                If serch = "Все" Or serch = "Не исполненные" Or serch = "На контроле" Or serch = "Исполненные" Then
-                    DropDownList3.SelectedValue = serch
+                If savedStatus = "Все" Or savedStatus = "Не исполненные" Or savedStatus = "На контроле" Or savedStatus = "Исполненные" Then
+                    DropDownList3.SelectedValue = savedStatus
                 End If
             End If
 
@@ -1979,24 +1978,24 @@ Partial Public Class _Default
 
 
         ' nmm sorts register numbers as numbers, so "9" comes before "10"; sorted as text, "10"
-        ' would come first. The numeric sort is used only when nn and pos1 read from rekv are both
+        ' would come first. The numeric sort is used only when pre1 and pos1 read from rekv are both
         ' blank. Otherwise the grid sorts on the text column nmestonah. Both values stay blank
         ' when the user is not signed in or no rekv row matched.
-        If Len(Trim(nn)) = 0 And Len(Trim(pos1)) = 0 Then
+        If Len(Trim(pre1)) = 0 And Len(Trim(pos1)) = 0 Then
             GridView1.Columns(1).SortExpression = "nmm"
         Else
             GridView1.Columns(1).SortExpression = "nmestonah"
         End If
 
-        ' Same rule for outgoing documents, based on nn1 and pos2.
-        If Len(Trim(nn1)) = 0 And Len(Trim(pos2)) = 0 Then
+        ' Same rule for outgoing documents, based on pre2 and pos2.
+        If Len(Trim(pre2)) = 0 And Len(Trim(pos2)) = 0 Then
             GridView2.Columns(1).SortExpression = "nmm"
         Else
             GridView2.Columns(1).SortExpression = "nmestonah"
         End If
 
-        ' Same rule for internal documents, based on nn2 and pos3.
-        If Len(Trim(nn2)) = 0 And Len(Trim(pos3)) = 0 Then
+        ' Same rule for internal documents, based on pre3 and pos3.
+        If Len(Trim(pre3)) = 0 And Len(Trim(pos3)) = 0 Then
             GridView3.Columns(1).SortExpression = "nmm"
         Else
             GridView3.Columns(1).SortExpression = "nmestonah"

@@ -1192,7 +1192,7 @@ Partial Public Class _Default
     ''' + 0.2D gives exactly 0.3D, where Double gives 0.30000000000000004. A result beyond
     ''' Decimal.MaxValue, about 7.9E+28, throws OverflowException instead of wrapping round.
     ''' </summary>
-    Dim superuni As Decimal
+    Dim nono As Decimal
 
     ''' <summary>
     ''' The page framework compiles the markup into its own class, derives it from this one, and
