@@ -60,7 +60,7 @@ Partial Public Class _Default
         ' Set before any query runs, so it holds even when no file is found.
         Session("nunu") = 1
 
-        Dim str_X1 As String
+        Dim fileName As String
 
         Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
             Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
@@ -89,12 +89,12 @@ Partial Public Class _Default
 
                     ' The put column must not be NULL for any returned row, because GetString
                     ' throws on NULL before the byte check below.
-                    str_X1 = dr.GetString(1)
+                    fileName = dr.GetString(1)
 
                     ' Rows with no stored bytes are only logged and the loop moves on. When no
                     ' row has bytes, no download is sent and the page renders normally.
                     If dr.IsDBNull(0) Then
-                        Console.WriteLine("{0} is unavailable.", str_X1)
+                        Console.WriteLine("{0} is unavailable.", fileName)
                     Else
 
                         ' Clear drops any page markup already buffered, so the file bytes are
@@ -103,7 +103,7 @@ Partial Public Class _Default
                         Response.Clear()
                         Response.Buffer = True
                         Response.ContentType = "application/octet-stream"
-                        Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
+                        Response.AddHeader("content-disposition", AttachmentDisposition(fileName))
                         Response.Charset = ""
                         Response.Cache.SetCacheability(HttpCacheability.NoCache)
 
@@ -131,7 +131,7 @@ Partial Public Class _Default
     Protected Sub SaveFileFS1File(sender As Object, e As EventArgs)
         Session("nunu") = 1
 
-        Dim str_X1 As String
+        Dim fileName As String
 
         Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
             Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
@@ -152,16 +152,16 @@ Partial Public Class _Default
             If dr.HasRows Then
                 Do While dr.Read()
 
-                    str_X1 = dr.GetString(1)
+                    fileName = dr.GetString(1)
 
                     If dr.IsDBNull(0) Then
-                        Console.WriteLine("{0} is unavailable.", str_X1)
+                        Console.WriteLine("{0} is unavailable.", fileName)
                     Else
 
                         Response.Clear()
                         Response.Buffer = True
                         Response.ContentType = "application/octet-stream"
-                        Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
+                        Response.AddHeader("content-disposition", AttachmentDisposition(fileName))
                         Response.Charset = ""
                         Response.Cache.SetCacheability(HttpCacheability.NoCache)
 
@@ -185,7 +185,7 @@ Partial Public Class _Default
     Protected Sub SaveFileFS2File(sender As Object, e As EventArgs)
         Session("nunu") = 1
 
-        Dim str_X1 As String
+        Dim fileName As String
 
         Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
             Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
@@ -206,16 +206,16 @@ Partial Public Class _Default
             If dr.HasRows Then
                 Do While dr.Read()
 
-                    str_X1 = dr.GetString(1)
+                    fileName = dr.GetString(1)
 
                     If dr.IsDBNull(0) Then
-                        Console.WriteLine("{0} is unavailable.", str_X1)
+                        Console.WriteLine("{0} is unavailable.", fileName)
                     Else
 
                         Response.Clear()
                         Response.Buffer = True
                         Response.ContentType = "application/octet-stream"
-                        Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
+                        Response.AddHeader("content-disposition", AttachmentDisposition(fileName))
                         Response.Charset = ""
                         Response.Cache.SetCacheability(HttpCacheability.NoCache)
 
@@ -240,7 +240,7 @@ Partial Public Class _Default
 
         Session("nunu") = 1
 
-        Dim str_X1 As String
+        Dim fileName As String
 
         Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
             Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
@@ -262,16 +262,16 @@ Partial Public Class _Default
             If dr.HasRows Then
                 Do While dr.Read()
 
-                    str_X1 = dr.GetString(1)
+                    fileName = dr.GetString(1)
 
                     If dr.IsDBNull(0) Then
-                        Console.WriteLine("{0} is unavailable.", str_X1)
+                        Console.WriteLine("{0} is unavailable.", fileName)
                     Else
 
                         Response.Clear()
                         Response.Buffer = True
                         Response.ContentType = "application/octet-stream"
-                        Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
+                        Response.AddHeader("content-disposition", AttachmentDisposition(fileName))
                         Response.Charset = ""
                         Response.Cache.SetCacheability(HttpCacheability.NoCache)
 
@@ -295,7 +295,7 @@ Partial Public Class _Default
     Protected Sub SaveFileFS4File(sender As Object, e As EventArgs)
         Session("nunu") = 1
 
-        Dim str_X1 As String
+        Dim fileName As String
 
         Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
             Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
@@ -316,16 +316,16 @@ Partial Public Class _Default
             If dr.HasRows Then
                 Do While dr.Read()
 
-                    str_X1 = dr.GetString(1)
+                    fileName = dr.GetString(1)
 
                     If dr.IsDBNull(0) Then
-                        Console.WriteLine("{0} is unavailable.", str_X1)
+                        Console.WriteLine("{0} is unavailable.", fileName)
                     Else
 
                         Response.Clear()
                         Response.Buffer = True
                         Response.ContentType = "application/octet-stream"
-                        Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
+                        Response.AddHeader("content-disposition", AttachmentDisposition(fileName))
                         Response.Charset = ""
                         Response.Cache.SetCacheability(HttpCacheability.NoCache)
 
@@ -349,7 +349,7 @@ Partial Public Class _Default
     Protected Sub SaveFileFS5File(sender As Object, e As EventArgs)
         Session("nunu") = 1
 
-        Dim str_X1 As String
+        Dim fileName As String
 
         Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
             Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
@@ -371,16 +371,16 @@ Partial Public Class _Default
             If dr.HasRows Then
                 Do While dr.Read()
 
-                    str_X1 = dr.GetString(1)
+                    fileName = dr.GetString(1)
 
                     If dr.IsDBNull(0) Then
-                        Console.WriteLine("{0} is unavailable.", str_X1)
+                        Console.WriteLine("{0} is unavailable.", fileName)
                     Else
 
                         Response.Clear()
                         Response.Buffer = True
                         Response.ContentType = "application/octet-stream"
-                        Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
+                        Response.AddHeader("content-disposition", AttachmentDisposition(fileName))
                         Response.Charset = ""
                         Response.Cache.SetCacheability(HttpCacheability.NoCache)
 
@@ -404,7 +404,7 @@ Partial Public Class _Default
     Protected Sub SaveFileFS6File(sender As Object, e As EventArgs)
         Session("nunu") = 1
 
-        Dim str_X1 As String
+        Dim fileName As String
 
         Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
             Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
@@ -425,16 +425,16 @@ Partial Public Class _Default
             If dr.HasRows Then
                 Do While dr.Read()
 
-                    str_X1 = dr.GetString(1)
+                    fileName = dr.GetString(1)
 
                     If dr.IsDBNull(0) Then
-                        Console.WriteLine("{0} is unavailable.", str_X1)
+                        Console.WriteLine("{0} is unavailable.", fileName)
                     Else
 
                         Response.Clear()
                         Response.Buffer = True
                         Response.ContentType = "application/octet-stream"
-                        Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
+                        Response.AddHeader("content-disposition", AttachmentDisposition(fileName))
                         Response.Charset = ""
                         Response.Cache.SetCacheability(HttpCacheability.NoCache)
 
@@ -458,7 +458,7 @@ Partial Public Class _Default
     Protected Sub SaveFileFS7File(sender As Object, e As EventArgs)
         Session("nunu") = 1
 
-        Dim str_X1 As String
+        Dim fileName As String
 
         Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
             Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
@@ -479,16 +479,16 @@ Partial Public Class _Default
             If dr.HasRows Then
                 Do While dr.Read()
 
-                    str_X1 = dr.GetString(1)
+                    fileName = dr.GetString(1)
 
                     If dr.IsDBNull(0) Then
-                        Console.WriteLine("{0} is unavailable.", str_X1)
+                        Console.WriteLine("{0} is unavailable.", fileName)
                     Else
 
                         Response.Clear()
                         Response.Buffer = True
                         Response.ContentType = "application/octet-stream"
-                        Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
+                        Response.AddHeader("content-disposition", AttachmentDisposition(fileName))
                         Response.Charset = ""
                         Response.Cache.SetCacheability(HttpCacheability.NoCache)
 
@@ -512,7 +512,7 @@ Partial Public Class _Default
     Protected Sub SaveFileFS9File(sender As Object, e As EventArgs)
         Session("nunu") = 1
 
-        Dim str_X1 As String
+        Dim fileName As String
 
         Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
             Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
@@ -533,12 +533,12 @@ Partial Public Class _Default
             dr = cmd.ExecuteReader()
             ' Reset before the read so the name is defined when vx returns no row. In that
             ' case the download goes out with an empty file name.
-            str_X1 = ""
+            fileName = ""
             If dr.HasRows Then
                 Do While dr.Read()
                     ' When several rows match, the last name read is the one used for every
                     ' file row below.
-                    str_X1 = dr.GetString(0)
+                    fileName = dr.GetString(0)
                 Loop
             Else
                 Console.WriteLine("No records returned.")
@@ -553,13 +553,13 @@ Partial Public Class _Default
                 Do While dr.Read()
 
                     If dr.IsDBNull(0) Then
-                        Console.WriteLine("{0} is unavailable.", str_X1)
+                        Console.WriteLine("{0} is unavailable.", fileName)
                     Else
 
                         Response.Clear()
                         Response.Buffer = True
                         Response.ContentType = "application/octet-stream"
-                        Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
+                        Response.AddHeader("content-disposition", AttachmentDisposition(fileName))
                         Response.Charset = ""
                         Response.Cache.SetCacheability(HttpCacheability.NoCache)
 
@@ -583,7 +583,7 @@ Partial Public Class _Default
     Protected Sub SaveFileFS10File(sender As Object, e As EventArgs)
         Session("nunu") = 1
 
-        Dim str_X1 As String
+        Dim fileName As String
 
         Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
             Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
@@ -602,10 +602,10 @@ Partial Public Class _Default
             ' from fileis, keyed on nomis.
             cmd = New NpgsqlCommand("SELECT foto2 FROM ish where nomis = " & Str(Session("nini")) & ";", conn)
             dr = cmd.ExecuteReader()
-            str_X1 = ""
+            fileName = ""
             If dr.HasRows Then
                 Do While dr.Read()
-                    str_X1 = dr.GetString(0)
+                    fileName = dr.GetString(0)
                 Loop
             Else
                 Console.WriteLine("No records returned.")
@@ -619,13 +619,13 @@ Partial Public Class _Default
                 Do While dr.Read()
 
                     If dr.IsDBNull(0) Then
-                        Console.WriteLine("{0} is unavailable.", str_X1)
+                        Console.WriteLine("{0} is unavailable.", fileName)
                     Else
 
                         Response.Clear()
                         Response.Buffer = True
                         Response.ContentType = "application/octet-stream"
-                        Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
+                        Response.AddHeader("content-disposition", AttachmentDisposition(fileName))
                         Response.Charset = ""
                         Response.Cache.SetCacheability(HttpCacheability.NoCache)
 
@@ -649,7 +649,7 @@ Partial Public Class _Default
     Protected Sub SaveFileFS11File(sender As Object, e As EventArgs)
         Session("nunu") = 1
 
-        Dim str_X1 As String
+        Dim fileName As String
 
         Using conn As NpgsqlConnection = New NpgsqlConnection(GetConnectionStringByName("DefaultConnection"))
             Dim cmd As NpgsqlCommand = New NpgsqlCommand("SELECT fstream FROM nast;", conn)
@@ -668,10 +668,10 @@ Partial Public Class _Default
             ' from filevnu, keyed on nomis.
             cmd = New NpgsqlCommand("SELECT foto2 FROM vnu where nomis = " & Str(Session("nini")) & ";", conn)
             dr = cmd.ExecuteReader()
-            str_X1 = ""
+            fileName = ""
             If dr.HasRows Then
                 Do While dr.Read()
-                    str_X1 = dr.GetString(0)
+                    fileName = dr.GetString(0)
                 Loop
             Else
                 Console.WriteLine("No records returned.")
@@ -685,13 +685,13 @@ Partial Public Class _Default
                 Do While dr.Read()
 
                     If dr.IsDBNull(0) Then
-                        Console.WriteLine("{0} is unavailable.", str_X1)
+                        Console.WriteLine("{0} is unavailable.", fileName)
                     Else
 
                         Response.Clear()
                         Response.Buffer = True
                         Response.ContentType = "application/octet-stream"
-                        Response.AddHeader("content-disposition", AttachmentDisposition(str_X1))
+                        Response.AddHeader("content-disposition", AttachmentDisposition(fileName))
                         Response.Charset = ""
                         Response.Cache.SetCacheability(HttpCacheability.NoCache)
 
@@ -718,15 +718,15 @@ Partial Public Class _Default
     Protected Sub GridView_RowDataBound(sender As Object, e As System.Web.UI.WebControls.GridViewRowEventArgs)
         ' "0" stays the match value when Session("nini") is unset or not positive, so then only a
         ' row whose first cell reads "0" is greyed.
-        Dim ddd As String = "0"
+        Dim selectedNom As String = "0"
         If Session("nini") > 0 Then
             ' Trim removes the leading space Str puts on positive numbers, so 42 becomes "42" and
             ' can equal the cell text.
-            ddd = Trim(Str(Session("nini")))
+            selectedNom = Trim(Str(Session("nini")))
         End If
         ' The first cell must hold the record number, and the row must have at least five cells,
         ' or the indexing below throws.
-        If Trim(e.Row.Cells(0).Text) = ddd Then
+        If Trim(e.Row.Cells(0).Text) = selectedNom Then
             e.Row.Cells(0).BackColor = Color.LightGray
             e.Row.Cells(1).BackColor = Color.LightGray
             e.Row.Cells(2).BackColor = Color.LightGray
