@@ -128,7 +128,6 @@ Partial Class _Default
         ' The three branches differ only in the row filter that follows the text search. With
         ' viv False, records are limited by org alone. With IspolYes False, they must also name
         ' @uusa or @adda in pop1 to pop5. Otherwise the wider filter in the last branch applies.
-        ' The first set runs while viv is still at its default False.
         If viv = False Then
             ' An empty datt0 or dkk0 becomes 01.01.1900 instead of going to to_date, so such
             ' records still get a real date in datt and dkk and sort as the oldest. nmm turns
